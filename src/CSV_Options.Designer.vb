@@ -35,6 +35,8 @@ Partial Class CSV_Options
         '
         'GroupBox1
         '
+        Me.GroupBox1.Controls.Add(Me.RadioButton1)
+        Me.GroupBox1.Controls.Add(Me.RadioButton2)
         Me.GroupBox1.Location = New System.Drawing.Point(12, 8)
         Me.GroupBox1.Name = "GroupBox1"
         Me.GroupBox1.Size = New System.Drawing.Size(296, 70)
@@ -43,7 +45,7 @@ Partial Class CSV_Options
         'RadioButton1
         '
         Me.RadioButton1.AutoSize = True
-        Me.RadioButton1.Location = New System.Drawing.Point(25, 28)
+        Me.RadioButton1.Location = New System.Drawing.Point(13, 20)
         Me.RadioButton1.Name = "RadioButton1"
         Me.RadioButton1.Size = New System.Drawing.Size(260, 17)
         Me.RadioButton1.Text = "Header and records in one file"
@@ -52,7 +54,7 @@ Partial Class CSV_Options
         'RadioButton2
         '
         Me.RadioButton2.AutoSize = True
-        Me.RadioButton2.Location = New System.Drawing.Point(25, 50)
+        Me.RadioButton2.Location = New System.Drawing.Point(13, 42)
         Me.RadioButton2.Name = "RadioButton2"
         Me.RadioButton2.Size = New System.Drawing.Size(260, 17)
         Me.RadioButton2.Text = "Header in a separate -hdr file"
@@ -60,6 +62,9 @@ Partial Class CSV_Options
         '
         'GroupBox2
         '
+        Me.GroupBox2.Controls.Add(Me.RadioButton3)
+        Me.GroupBox2.Controls.Add(Me.RadioButton4)
+        Me.GroupBox2.Controls.Add(Me.RadioButton5)
         Me.GroupBox2.Location = New System.Drawing.Point(12, 84)
         Me.GroupBox2.Name = "GroupBox2"
         Me.GroupBox2.Size = New System.Drawing.Size(296, 85)
@@ -68,7 +73,7 @@ Partial Class CSV_Options
         'RadioButton3
         '
         Me.RadioButton3.AutoSize = True
-        Me.RadioButton3.Location = New System.Drawing.Point(25, 102)
+        Me.RadioButton3.Location = New System.Drawing.Point(13, 18)
         Me.RadioButton3.Name = "RadioButton3"
         Me.RadioButton3.Size = New System.Drawing.Size(260, 17)
         Me.RadioButton3.Text = "Regional default"
@@ -77,7 +82,7 @@ Partial Class CSV_Options
         'RadioButton4
         '
         Me.RadioButton4.AutoSize = True
-        Me.RadioButton4.Location = New System.Drawing.Point(25, 124)
+        Me.RadioButton4.Location = New System.Drawing.Point(13, 40)
         Me.RadioButton4.Name = "RadioButton4"
         Me.RadioButton4.Size = New System.Drawing.Size(260, 17)
         Me.RadioButton4.Text = "Comma"
@@ -86,7 +91,7 @@ Partial Class CSV_Options
         'RadioButton5
         '
         Me.RadioButton5.AutoSize = True
-        Me.RadioButton5.Location = New System.Drawing.Point(25, 146)
+        Me.RadioButton5.Location = New System.Drawing.Point(13, 62)
         Me.RadioButton5.Name = "RadioButton5"
         Me.RadioButton5.Size = New System.Drawing.Size(260, 17)
         Me.RadioButton5.Text = "Semicolon"
@@ -117,12 +122,7 @@ Partial Class CSV_Options
         Me.ClientSize = New System.Drawing.Size(320, 210)
         Me.Controls.Add(Me.Cancel_Button)
         Me.Controls.Add(Me.OK_Button)
-        Me.Controls.Add(Me.RadioButton5)
-        Me.Controls.Add(Me.RadioButton4)
-        Me.Controls.Add(Me.RadioButton3)
         Me.Controls.Add(Me.GroupBox2)
-        Me.Controls.Add(Me.RadioButton2)
-        Me.Controls.Add(Me.RadioButton1)
         Me.Controls.Add(Me.GroupBox1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False

@@ -863,12 +863,14 @@ Public Class Form1
                         output_string = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(SaveFileDialog1.FileName), System.IO.Path.GetFileNameWithoutExtension(SaveFileDialog1.FileName) + "-hdr" + System.IO.Path.GetExtension(SaveFileDialog1.FileName))
                     End If
                     output_file_stream_writer = New System.IO.StreamWriter(output_string, False)
+                    output_file_stream_writer.NewLine = vbCr & vbLf
                     For rowindex = 0 To filegridobject.rowcount - 1
                         output_file_stream_writer.WriteLine(filegridobject.Rows.Item(rowindex).cells(0).value & csv_regional_decimal_separator & filegridobject.Rows.Item(rowindex).cells(1).value)
                     Next
                     If combine_file_option = 0 Then
                         output_file_stream_writer.Close()
                         output_file_stream_writer = New System.IO.StreamWriter(SaveFileDialog1.FileName, False)
+                        output_file_stream_writer.NewLine = vbCr & vbLf
                     End If
                     ' Headings come from columnheaderage by grid column index. The last one is
                     ' written without a trailing separator.

@@ -162,7 +162,7 @@ Public Class Diag_Timing
                 DataGridView1.Rows(rowselected).Cells(2).Style.BackColor = failcolor
             End If
             ' Discards any further buffered output so the next command reads only its own reply.
-            _serialPort.ReadExisting()
+            _serialPort.DiscardInBuffer()
         Catch ex As Exception
 
             Label1.Text = DataGridView1.Rows.Item(rowselected).Cells(0).Value & " - No Response"
@@ -211,7 +211,7 @@ Public Class Diag_Timing
             ' The value is the second space-separated token. A reply without a space throws and is
             ' shown as No Response.
             DataGridView1.Rows.Item(rowselected).Cells(2).Value = answer(1)
-            _serialPort.ReadExisting()
+            _serialPort.DiscardInBuffer()
             Label1.Text = DataGridView1.Rows.Item(rowselected).Cells(0).Value & " read as " & readline
         Catch ex As Exception
 

@@ -258,7 +258,7 @@ Public Class Diagnostics
 
             End If
             ' Leftover input is discarded so the next command's ReadLine reads its own reply.
-            _serialPort.ReadExisting()
+            _serialPort.DiscardInBuffer()
         Catch ex As Exception
             Label1.Text = DataGridView1.Rows(rowselected).Cells(0).Value & " - No Response"
 
@@ -318,7 +318,7 @@ Public Class Diagnostics
             Dim EvalChr() As String
             EvalChr = Split(readline, " ")
             DataGridView1.Rows(rowselected).Cells(2).Value = EvalChr(1)
-            _serialPort.ReadExisting()
+            _serialPort.DiscardInBuffer()
             Label1.Text = DataGridView1.Rows(rowselected).Cells(0).Value & " read as " & readline
         Catch ex As Exception
             Label1.Text = DataGridView1.Rows(rowselected).Cells(0).Value & " - No Response"

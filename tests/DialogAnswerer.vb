@@ -14,6 +14,8 @@ Public Class DialogAnswerer
     Public MessageAnswer As String = "OK"
     Public OnForm As Action(Of Form)
     Private ReadOnly ticker As New Timer With {.Interval = 100}
+    ' Forms being answered, so that a nested tick leaves them alone.
+    Private ReadOnly answering As New HashSet(Of Form)
 
     Public Sub New()
         AddHandler ticker.Tick, AddressOf Answer
@@ -21,9 +23,8 @@ Public Class DialogAnswerer
     End Sub
 
     Private Sub Answer(sender As Object, e As EventArgs)
-        ticker.Stop()
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Not f.Modal OrElse Not f.Visible Then Continue For
+            If Not f.Modal OrElse Not f.Visible OrElse Not answering.Add(f) Then Continue For
             Dim kind As String = f.GetType().Name
             If kind = "MessageBoxForm" Then
                 Messages.Add(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
@@ -37,10 +38,20 @@ Public Class DialogAnswerer
                 combos(1).Text = FilePath
                 f.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
             ElseIf OnForm IsNot Nothing Then
-                OnForm(f)
+                ' A busy timer does not tick again, so windows that OnForm's job opens need another.
+                Dim nested As New Timer With {.Interval = 100}
+                AddHandler nested.Tick, AddressOf Answer
+                nested.Start()
+                Try
+                    OnForm(f)
+                Finally
+                    nested.Dispose()
+                    answering.Remove(f)
+                End Try
+                Continue For
             End If
+            answering.Remove(f)
         Next
-        ticker.Start()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -44,13 +44,16 @@ Public MustInherit Class ProgramTests
     End Sub
 
     ''' <summary>
-    ''' Shows one of the program's dialogs and lets act set it before it is closed with OK.
+    ''' Shows one of the program's dialogs and lets act use it before it is closed, with OK where it has one.
     ''' </summary>
     Protected Sub UseDialog(button As Button, act As Action(Of Form))
         dialogs.OnForm = Sub(f)
                              dialogs.OnForm = Nothing
-                             act(f)
-                             f.AcceptButton.PerformClick()
+                             Try
+                                 act(f)
+                             Finally
+                                 If f.AcceptButton Is Nothing Then f.Close() Else f.AcceptButton.PerformClick()
+                             End Try
                          End Sub
         button.PerformClick()
     End Sub

@@ -1348,9 +1348,9 @@ erout:
         End If
 
 
-        ' find backslashes (\) 
+        ' find the last separator, a backslash (\) or, under Mono, a slash
         For i = filename.Length - 1 To 1 Step -1
-            If filename(i) = "\" Then
+            If filename(i) = "\" Or filename(i) = "/" Then
                 Exit For
             End If
         Next

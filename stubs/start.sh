@@ -11,6 +11,10 @@ dotnet build -v q -nologo "$here/instrument/Instrument.vbproj" >/dev/null
 gcc -shared -fPIC -o "$out/ptyioctl.so" "$here/ptyioctl.c" -ldl
 [ $# -gt 0 ] || set -- "$here/instrument/data/touch.csv" "$here/instrument/data/touch.csv"
 cd "$out"
+# Under MONO_IOMAP, Mono's Shell finds bin\unzip.exe as bin/unzip.exe and starts the file named
+# bin\unzip.exe, backslash included, so the stand-in goes under both names.
+cp "$here/unzip.sh" bin/unzip.exe
+cp "$here/unzip.sh" 'bin\unzip.exe'
 socat pty,link=COM3,raw,echo=0 EXEC:"mono $here/instrument/bin/Debug/net48/Instrument.exe $*" &
 stand_in=$!
 trap 'kill $stand_in 2>/dev/null' EXIT
@@ -19,4 +23,4 @@ while [ ! -e COM3 ]; do sleep 0.1; done
 exec 3<>COM3
 run="mono Stripemaster.exe"
 [ -n "${DISPLAY:-}" ] || run="xvfb-run -a -s '-screen 0 1280x1024x24' $run"
-LD_PRELOAD="$out/ptyioctl.so" MONO_IOMAP=all eval "$run"
+LD_PRELOAD="$out/ptyioctl.so" LD_LIBRARY_PATH="$out" MONO_IOMAP=all eval "$run"

@@ -4,7 +4,7 @@ Imports Stripemaster
 ''' Runs the jobs against the instrument stand-in, joined to port COM3 of the working folder as
 ''' stubs/start.sh joins it.
 ''' </summary>
-Public Class InstrumentTests
+Partial Public Class InstrumentTests
     Inherits ProgramTests
     Private ReadOnly standIn As Process
     Private ReadOnly holder As Process

@@ -156,7 +156,7 @@ Module Instrument
                 Clear()
                 Send("FCLR OK")
             Case "DFIR" : Send(Flash())
-            Case "FIRMWARE" : Send("FIRMWARE READY")
+            Case "FIRMWARE" : Send("FIRMWARE READY, " & displayFiles.Count & " DISPLAY FILES")
             Case Else : Setting(command)
         End Select
     End Sub
@@ -223,6 +223,59 @@ Module Instrument
         Return String.Join(",", values.Select(Function(v) v.ToString("F2", Globalization.CultureInfo.InvariantCulture)))
     End Function
 
+    ''' <summary>
+    ''' The display-code transfer: "f" about twice a second until the first block comes; each block
+    ''' (01, number, 255 - number, 128 bytes, CRC-16) is answered 06, or 15 and one more byte when
+    ''' wrong; 16 closes a file (answered by 06 and one more byte), 17 ends the transfer.
+    ''' </summary>
     Sub DisplayTransfer()
+        Dim one As Integer
+        While Not received.TryTake(one, 500)
+            Send("f", "")
+        End While
+        Dim current As New List(Of Byte)
+        Do
+            Select Case one
+                Case 1
+                    Dim block(131) As Byte
+                    For index = 0 To 131
+                        If Not received.TryTake(one, 2000) Then Return
+                        block(index) = one
+                    Next
+                    Dim data = block.Skip(2).Take(128).ToArray()
+                    If block(1) = 255 - block(0) AndAlso Crc(data) = block(130) * 256 + block(131) Then
+                        current.AddRange(data)
+                        SendBytes(6)
+                    Else
+                        SendBytes(&H15, &H15)
+                    End If
+                Case &H16
+                    displayFiles.Add(current.ToArray())
+                    current = New List(Of Byte)
+                    SendBytes(6, 6)
+                Case &H17
+                    Return
+            End Select
+            If Not received.TryTake(one, 10000) Then Return
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' CRC-16 with polynomial 0x1021 and start 0, most significant bit first.
+    ''' </summary>
+    Function Crc(data() As Byte) As Integer
+        Dim value As Integer = 0
+        For Each item In data
+            value = value Xor (CInt(item) << 8)
+            For bit = 0 To 7
+                value = If((value And &H8000) <> 0, (value << 1) Xor &H1021, value << 1) And &HFFFF
+            Next
+        Next
+        Return value
+    End Function
+
+    Sub SendBytes(ParamArray bytes() As Byte)
+        output.Write(bytes, 0, bytes.Length)
+        output.Flush()
     End Sub
 End Module

@@ -10,12 +10,16 @@ dotnet build -v q -nologo "$here/../src/Stripemaster.vbproj" >/dev/null
 dotnet build -v q -nologo "$here/instrument/Instrument.vbproj" >/dev/null
 gcc -shared -fPIC -o "$out/ptyioctl.so" "$here/ptyioctl.c" -ldl
 [ $# -gt 0 ] || set -- "$here/instrument/data/touch.csv" "$here/instrument/data/touch.csv"
+stand_in_args=()
+for argument in "$@"; do
+    if [ -e "$argument" ]; then stand_in_args+=("$(realpath "$argument")"); else stand_in_args+=("$argument"); fi
+done
 cd "$out"
 # Under MONO_IOMAP, Mono's Shell finds bin\unzip.exe as bin/unzip.exe and starts the file named
 # bin\unzip.exe, backslash included, so the stand-in goes under both names.
 cp "$here/unzip.sh" bin/unzip.exe
 cp "$here/unzip.sh" 'bin\unzip.exe'
-socat pty,link=COM3,raw,echo=0 EXEC:"mono $here/instrument/bin/Debug/net48/Instrument.exe $*" &
+socat pty,link=COM3,raw,echo=0 EXEC:"mono $here/instrument/bin/Debug/net48/Instrument.exe ${stand_in_args[*]}" &
 stand_in=$!
 trap 'kill $stand_in 2>/dev/null' EXIT
 while [ ! -e COM3 ]; do sleep 0.1; done

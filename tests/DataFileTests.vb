@@ -63,10 +63,11 @@ Public Class DataFileTests
             Assert.Equal(1 + 3, lines.Length)
             File.WriteAllText(saved, File.ReadAllText(Path.Combine(work, "saved-hdr.csv")) & File.ReadAllText(saved))
         End If
-        Dim first = Grid("MainDataGrid").Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value))).ToList()
+        Dim records = Function() Grid("MainDataGrid").Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value))).ToList()
+        Dim first = records()
         OpenFile(saved)
         Assert.Equal(2, Tabs().Count)
-        Dim again = Grid("MainDataGrid").Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value))).ToList()
+        Dim again = records()
         Assert.Equal(first, again)
     End Sub
 

@@ -131,14 +131,13 @@ Module Instrument
     End Sub
 
     Sub Answer(command As String)
-        Dim records As List(Of String) = If(selected >= 1 AndAlso selected <= files.Count, files(selected - 1), New List(Of String))
         Dim parts() As String = command.Split(","c)
+        If parts(0) = "FSCF" Then selected = Val(parts(1))
+        Dim records As List(Of String) = If(selected >= 1 AndAlso selected <= files.Count, files(selected - 1), New List(Of String))
         Select Case parts(0)
             Case "" : Return
             Case "MODL" : Send("MODL " & ModelName())
             Case "FSCF"
-                selected = Val(parts(1))
-                records = If(selected >= 1 AndAlso selected <= files.Count, files(selected - 1), New List(Of String))
                 Send("FSCF," & selected & "," & records.Count)
             Case "OFHS"
                 Dim header = FileHeader(records.Count)

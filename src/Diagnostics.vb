@@ -415,7 +415,7 @@ Public Class Diagnostics
             allchars = OpenFileDialog1.FileName
             chroffset = allchars.Length - 1
             For i = chroffset To 1 Step -1
-                If allchars(i) = "\" Then
+                If allchars(i) = "\" Or allchars(i) = "/" Then
                     Exit For
                 End If
             Next
@@ -507,7 +507,7 @@ Public Class Diagnostics
             allchars = SaveFileDialog1.FileName
             chroffset = allchars.Length - 1
             For i = chroffset To 1 Step -1
-                If allchars(i) = "\" Then
+                If allchars(i) = "\" Or allchars(i) = "/" Then
                     Exit For
                 End If
             Next

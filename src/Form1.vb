@@ -251,6 +251,10 @@ Public Class Form1
         If TabControl1.TabCount = 0 Then
             add_empty_tab()
         End If
+        ' Mono keeps the index of a disposed selected tab and raises no SelectedIndexChanged for
+        ' it, so the selected page is shown and the shared grids pointed at it here.
+        TabControl1.SelectedTab.Show()
+        arrange_windows()
     End Sub
 
     Private Sub TabControl1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabControl1.SelectedIndexChanged
@@ -288,15 +292,22 @@ Public Class Form1
         Dim index As Integer
 
         ' The tab is created before parsing so the grids exist, and parsing may dispose it again
-        ' for an invalid file.
-        Call Create_New_Tab()
+        ' for an invalid file. The file's model line sets the Color and Qd flags first, as the MODL
+        ' reply does for Download Data.
+        Try
+            Dim model_text As String = My.Computer.FileSystem.ReadAllText(OpenFileDialog1.FileName)
+            SM2Cdetected = model_text.Contains("STRIPEMASTER 2 Color")
+            SM2Qddetected = model_text.Contains("STRIPEMASTER 2 Qd")
+        Catch ex As Exception
+        End Try
+        Call Create_New_Tab(SM2Cdetected Or SM2Qddetected)
 
         datafolder = OpenFileDialog1.FileName
-        ' Scans back for the last backslash. If none is found, index stops at 0 and the whole name
-        ' becomes the tab title.
+        ' Scans back for the last backslash or slash. If none is found, index stops at 0 and the
+        ' whole name becomes the tab title.
         index = datafolder.Length - 1
         While index >= 1
-            If datafolder.Chars(index) = "\" Then
+            If datafolder.Chars(index) = "\" Or datafolder.Chars(index) = "/" Then
                 Exit While
             End If
             index = index - 1
@@ -812,7 +823,7 @@ Public Class Form1
             Dim index As Integer = csv_output_file_location.Length - 1
 
             While index >= 1
-                If csv_output_file_location.Chars(index) = "\" Then
+                If csv_output_file_location.Chars(index) = "\" Or csv_output_file_location.Chars(index) = "/" Then
                     Exit While
                 End If
                 index = index - 1

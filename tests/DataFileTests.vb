@@ -15,7 +15,7 @@ Public Class DataFileTests
     <Fact>
     Public Sub OpenDataFileFillsHeaderAndRecordsAndLogsBadValues()
         OpenFile(touch)
-        Assert.EndsWith("touch.csv", main.TabControl1.SelectedTab.Text)
+        Assert.Equal("touch.csv", main.TabControl1.SelectedTab.Text)
         Dim header = Grid("MainFileGrid")
         Assert.Equal(numberoffilerows - 3, header.RowCount)
         Assert.Equal("STRIPEMASTER 2 TOUCH", header.Rows(1).Cells(1).Value)
@@ -29,6 +29,20 @@ Public Class DataFileTests
         Dim shown As String = Nothing
         UseDialog(main.Button6, Sub(f) shown = f.Controls("TextBox1").Text)
         Assert.Contains("Record 3,Reading", shown)
+    End Sub
+
+    <Fact>
+    Public Sub AColorFileKeepsItsColumnsAndATouchFileAfterItSavesAShapefile()
+        OpenFile(Path.Combine(data, "color.csv"))
+        Assert.Equal(26, Grid("MainDataGrid").ColumnCount)
+        Dim saved = Path.Combine(work, "color.csv")
+        SaveAs(saved, 1)
+        Assert.Equal(data, main.SaveFileDialog1.InitialDirectory)
+        Assert.EndsWith(",5,0.305,0.321,64.2,188", File.ReadAllLines(saved)(numberoffilerows + 1))
+        OpenFile(touch)
+        Assert.Equal(22, Grid("MainDataGrid").ColumnCount)
+        SaveAs(Path.Combine(work, "touch.shp"), 5)
+        Assert.Equal(32 + 22 * 32 + 1, BitConverter.ToInt16(File.ReadAllBytes(Path.Combine(work, "touch.dbf")), 8))
     End Sub
 
     <Fact>
@@ -140,9 +154,12 @@ Public Class DataFileTests
     End Function
 
     <Fact>
-    Public Sub TabsCloseAndTheSplitterDrags()
-        OpenFile(touch)
-        OpenFile(touch)
+    Public Sub TabsCloseShowingTheTabThatSlidInAndTheSplitterDrags()
+        Dim third = Path.Combine(work, "third.csv")
+        File.WriteAllText(third, File.ReadAllText(touch).Replace("County Roads", "City Streets"))
+        For Each file In {touch, touch, third}
+            OpenFile(file)
+        Next
         Dim page = main.TabControl1.SelectedTab
         Dim width = Grid("MainFileGrid").Width
         Dim mouse = Sub(name As String, x As Integer) GetType(Form1).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main, {page, New MouseEventArgs(MouseButtons.Left, 1, x, 100, 0)})
@@ -151,10 +168,16 @@ Public Class DataFileTests
         mouse("Mouse_Moveage_Up", width + 120)
         Assert.Equal(width + 120, Grid("MainFileGrid").Width)
         Assert.Equal(width + 130, Grid("MainDataGrid").Left)
-        For Each count In {1, 0}
-            CType(page.Controls("Close-da-tab"), Button).PerformClick()
-            Assert.Equal(count, Tabs().Where(Function(t) t.EndsWith("touch.csv")).Count())
-            page = main.TabControl1.SelectedTab
+        main.TabControl1.SelectedIndex = 1
+        For Each count In {2, 1, 0}
+            CType(main.TabControl1.SelectedTab.Controls("Close-da-tab"), Button).PerformClick()
+            Assert.Equal(count, Tabs().Where(Function(t) t.EndsWith(".csv")).Count())
+            Assert.True(main.TabControl1.SelectedTab.Visible)
+            If count = 2 Then
+                Assert.Equal("third.csv", main.TabControl1.SelectedTab.Text)
+                SaveAs(Path.Combine(work, "shown.csv"), 1)
+                Assert.Contains("Customer Name,City Streets", File.ReadAllLines(Path.Combine(work, "shown.csv")))
+            End If
         Next
         Assert.Equal({"Empty"}, Tabs())
     End Sub

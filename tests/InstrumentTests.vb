@@ -143,6 +143,7 @@ Partial Public Class InstrumentTests
                                     Assert.Equal(form.passcolor, row("SCAN").Cells(2).Style.BackColor)
                                     dialogs.FilePath = config
                                     form.Button8.PerformClick()
+                                    Assert.Equal(work, File.ReadAllText(app_data_files_location & "\diagnostic_files_location.txt"))
                                     form.Button4.PerformClick()
                                     Assert.Equal("Memory All Cleared", form.Label1.Text)
                                     form.Button2.PerformClick()

@@ -45,6 +45,11 @@ Public Class Configure
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         For Each row As DataGridViewRow In DataGridView1.Rows
+            ' As in Diagnostics' Set Value, a value cell never filled sends nothing.
+            If IsNothing(row.Cells(2).Value) Then
+                Label1.Text = row.Cells(0).Value & " not set."
+                Continue For
+            End If
             Try
                 _serialPort.WriteLine(row.Cells(0).Value & " " & row.Cells(2).Value)
                 readline = _serialPort.ReadLine()

@@ -121,7 +121,7 @@ Public Class Diag_Timing
         DataGridView1.Rows(0).Cells(0).Selected = True
     End Sub
 
-    Private Sub DataGridView1_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellValidated
+    Private Sub DataGridView1_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellValidated, DataGridView1.CellEndEdit
         Dim row As Integer
         For row = 0 To diagnostics_commands.Length - 1
             If IsNothing(DataGridView1.Rows.Item(row).Cells(2).Value) Then

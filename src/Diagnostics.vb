@@ -199,7 +199,7 @@ Public Class Diagnostics
     ''' Every row is checked after any edit, not just the edited one. A value longer than its limit
     ''' is cut to its first characters, e.g. "12345678" on SERN (limit 6) becomes "123456".
     ''' </summary>
-    Private Sub DataGridView1_CellValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellValidated
+    Private Sub DataGridView1_CellValidated(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellValidated, DataGridView1.CellEndEdit
         Dim icount As Integer
         For icount = 0 To diagnostics_commands.Length - 1
 

@@ -693,7 +693,7 @@ endhex:
             ' Rows start on 256-byte boundaries (ROW_START_MASK) while offsets within a row use
             ' DeviceWrtBlock - 1, so the two agree when writeblock in the INI is 256; outDat also
             ' caps a row at 512 bytes.
-            StartAddr = mcuHEX(1).address And ROW_START_MASK
+            StartAddr = mcuHEX(0).address And ROW_START_MASK
             ' rowfull stays True while every byte placed in the row, other than each fourth, is
             ' FF; such rows are left out of the row file.
             rowfull = True  'sets the first row to write

@@ -513,7 +513,7 @@ Public Class Form1
 
         ' Key 17 (Ctrl) clears the sequence and starts a new one. KeyPreview lets the form see
         ' keys before the focused control does.
-        If e.KeyValue = 17 Then
+        If e.KeyCode = 17 Then
             secret_command_index = 0
             For i = 0 To secret_command.Length - 1
                 secret_command(i) = 0

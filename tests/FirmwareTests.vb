@@ -2,7 +2,7 @@ Imports System.IO.Compression
 Imports Stripemaster
 
 ''' <summary>
-''' Firmware Update with a package made here: a .pdb of two display files and a .hex of two rows,
+''' Firmware Update with a package made here: a .pdb of two display files and a .hex of two rows whose first two records fall in different rows,
 ''' against the instrument stand-in and the bootloader library stand-in.
 ''' </summary>
 Partial Public Class InstrumentTests
@@ -18,8 +18,8 @@ Partial Public Class InstrumentTests
     Private Function Package(checksumRight As Boolean) As String
         Dim folder = Path.Combine(work, "package")
         Directory.CreateDirectory(folder)
-        Dim hex = {Record(0, 4, {0, 0}), Record(&H1000, 0, code.Take(16).ToArray()), Record(&H1010, 0, code.Skip(16).Take(16).ToArray()),
-                   Record(&H1100, 0, code.Skip(32).ToArray()), ":00000001FF"}
+        Dim hex = {Record(0, 4, {0, 0}), Record(&H1010, 0, code.Take(16).ToArray()), Record(&H1100, 0, code.Skip(16).Take(16).ToArray()),
+                   Record(&H1110, 0, code.Skip(32).ToArray()), ":00000001FF"}
         If Not checksumRight Then hex(2) = hex(2).Substring(0, hex(2).Length - 2) & "00"
         File.WriteAllText(Path.Combine(folder, "update.hex"), String.Join(vbCrLf, hex) & vbCrLf)
         Dim pdb(93 + 400) As Byte
@@ -75,8 +75,8 @@ Partial Public Class InstrumentTests
         Assert.Contains("Writing: 880", log)
         Assert.EndsWith("Success!" & vbLf, log)
         Dim image = File.ReadAllBytes(Path.Combine(work, "picboot_memory.bin"))
-        Assert.Equal(code.Take(32), image.Skip(&H1000).Take(32))
-        Assert.Equal(code.Skip(32), image.Skip(&H1100).Take(16))
+        Assert.Equal(code.Take(16), image.Skip(&H1010).Take(16))
+        Assert.Equal(code.Skip(16), image.Skip(&H1100).Take(32))
         Assert.Equal({255, 255, 255, 0}, image.Skip(&H1020).Take(4).Select(Function(b) CInt(b)))
     End Sub
 

@@ -88,10 +88,11 @@ Partial Public Class InstrumentTests
     Public Sub ConfigureWritesNamesThatTheNextDownloadAndItsKmlShow()
         UseDialog(main.Button1, Sub(f)
                                     Dim grid = CType(f.Controls("DataGridView1"), DataGridView)
-                                    CType(f.Controls("Button2"), Button).PerformClick()
-                                    Assert.Equal("Stop Bar", grid.Rows(0).Cells(2).Value)
-                                    Assert.Equal("Beads Missing", grid.Rows(14).Cells(2).Value)
                                     grid.Rows(0).Cells(2).Value = "Big Stop Bar"
+                                    CType(f.Controls("Button1"), Button).PerformClick()
+                                    CType(f.Controls("Button2"), Button).PerformClick()
+                                    Assert.Equal("Big Stop Bar", grid.Rows(0).Cells(2).Value)
+                                    Assert.Equal("Beads Missing", grid.Rows(14).Cells(2).Value)
                                     grid.Rows(12).Cells(2).Value = "Very Faded"
                                     CType(f.Controls("Button1"), Button).PerformClick()
                                     Assert.Equal("CMT8 set to Other", f.Controls("Label1").Text)
@@ -105,9 +106,21 @@ Partial Public Class InstrumentTests
         Assert.Contains("(Very Faded)", text)
     End Sub
 
+    ''' <summary>
+    ''' Types text into a cell as a user does, then moves on to button, which ends the edit.
+    ''' </summary>
+    Private Shared Sub Edit(cell As DataGridViewCell, text As String, button As Button)
+        cell.DataGridView.CurrentCell = cell
+        cell.DataGridView.BeginEdit(True)
+        cell.DataGridView.EditingControl.Text = text
+        button.Focus()
+        Application.DoEvents()
+    End Sub
+
     Private Sub UnlockDiagnostics()
         Dim press = GetType(Form1).GetMethod("Form1_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        For Each key In {Keys.ControlKey, Keys.G, Keys.A, Keys.M, Keys.M, Keys.A, Keys.R, Keys.O, Keys.A, Keys.D}
+        ' A typed Ctrl as Mono sends it, and a wrong try before the right one.
+        For Each key In {Keys.Control Or Keys.ControlKey, Keys.X, Keys.Control Or Keys.ControlKey, Keys.G, Keys.A, Keys.M, Keys.M, Keys.A, Keys.R, Keys.O, Keys.A, Keys.D}
             press.Invoke(main, {main, New KeyEventArgs(key)})
         Next
     End Sub
@@ -125,10 +138,7 @@ Partial Public Class InstrumentTests
                                     form.Button2.PerformClick()
                                     Assert.Equal("100234", row("SERN").Cells(2).Value)
                                     Assert.Equal("1.23", row("SFCR").Cells(2).Value)
-                                    row("SERN").Cells(2).Value = "98765432"
-                                    GetType(Diagnostics).GetMethod("DataGridView1_CellValidated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {grid, New DataGridViewCellEventArgs(2, 0)})
-                                    Assert.Equal("987654", row("SERN").Cells(2).Value)
-                                    form.rowselected = 0
+                                    Edit(row("SERN").Cells(2), "98765432", form.Button11)
                                     form.Button11.PerformClick()
                                     Assert.Equal("SERN set to 987654", form.Label1.Text)
                                     row("SERN").Cells(2).Value = ""
@@ -186,6 +196,8 @@ Partial Public Class InstrumentTests
                    form.TextBox7.Text = "5"
                    form.TextBox3.Text = "10"
                    Assert.Equal("Total Flashes = 15: 1 Min, 15 Sec", form.Label8.Text)
+                   Edit(form.DataGridView1.Rows(1).Cells(2), "40555", form.Button11)
+                   Assert.Equal("4055", form.DataGridView1.Rows(1).Cells(2).Value)
                    form.TextBox7.Text = "1"
                    form.Button6.PerformClick()
                    Assert.True(DialogAnswerer.WaitFor(Function() form.Label10.Text.StartsWith("1:"), 30))

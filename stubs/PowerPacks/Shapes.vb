@@ -1,5 +1,5 @@
 ' Stand-in for Microsoft.VisualBasic.PowerPacks (not available here): ShapeContainer, Shape and
-' LineShape with only the members Diag_Timing.Designer.vb uses. The container draws its lines.
+' LineShape with only the members Diag_Timing.Designer.vb uses. The container draws its lines on its parent.
 Namespace Global.Microsoft.VisualBasic.PowerPacks
 
     Public MustInherit Class Shape
@@ -23,11 +23,15 @@ Namespace Global.Microsoft.VisualBasic.PowerPacks
         Inherits System.Windows.Forms.Control
         Public ReadOnly Property Shapes As New System.Collections.Generic.List(Of Shape)
 
-        Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
-            MyBase.OnPaint(e)
-            For Each item As Shape In Shapes
-                item.Draw(e.Graphics)
-            Next
+        ' Hidden, drawing its lines on its parent: a window the size of the form would cover the
+        ' parent's other controls under Mono.
+        Public Sub New()
+            Visible = False
+        End Sub
+
+        Protected Overrides Sub OnParentChanged(ByVal e As System.EventArgs)
+            MyBase.OnParentChanged(e)
+            If Parent IsNot Nothing Then AddHandler Parent.Paint, Sub(sender, args) Shapes.ForEach(Sub(item) item.Draw(args.Graphics))
         End Sub
     End Class
 End Namespace

@@ -1,5 +1,6 @@
 ' Stand-in for Microsoft.VisualBasic.PowerPacks (not available here): ShapeContainer, Shape and
-' LineShape with only the members Diag_Timing.Designer.vb uses. The container draws its lines on its parent.
+' LineShape with only the members Diag_Timing.Designer.vb uses. The container draws its lines
+' on its parent.
 Namespace Global.Microsoft.VisualBasic.PowerPacks
 
     Public MustInherit Class Shape

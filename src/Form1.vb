@@ -774,6 +774,16 @@ Public Class Form1
         Dim row_record_count As Integer
 
 
+        ' The selected tab's Model line sets the Color and Qd flags, as in Opendatafileage.
+        Try
+            For rowindex = 0 To filegridobject.rowcount - 1
+                If filegridobject.Rows.Item(rowindex).cells(0).value = "Model" Then
+                    SM2Cdetected = filegridobject.Rows.Item(rowindex).cells(1).value.Contains("STRIPEMASTER 2 Color")
+                    SM2Qddetected = filegridobject.Rows.Item(rowindex).cells(1).value.Contains("STRIPEMASTER 2 Qd")
+                End If
+            Next
+        Catch ex As Exception
+        End Try
         l_num_cols = numberofdatacolumns
         If SM2Cdetected = False Then
             l_num_cols = numberofdatacolumns - 4

@@ -32,7 +32,7 @@ Public Class DataFileTests
     End Sub
 
     <Fact>
-    Public Sub AColorFileKeepsItsColumnsAndATouchFileAfterItSavesAShapefile()
+    Public Sub AColorAndATouchTabEachSaveAShapefileWithTheirOwnColumns()
         OpenFile(Path.Combine(data, "color.csv"))
         Assert.Equal(26, Grid("MainDataGrid").ColumnCount)
         Dim saved = Path.Combine(work, "color.csv")
@@ -41,8 +41,11 @@ Public Class DataFileTests
         Assert.EndsWith(",5,0.305,0.321,64.2,188", File.ReadAllLines(saved)(numberoffilerows + 1))
         OpenFile(touch)
         Assert.Equal(22, Grid("MainDataGrid").ColumnCount)
-        SaveAs(Path.Combine(work, "touch.shp"), 5)
-        Assert.Equal(32 + 22 * 32 + 1, BitConverter.ToInt16(File.ReadAllBytes(Path.Combine(work, "touch.dbf")), 8))
+        For Each index In {0, 1}
+            main.TabControl1.SelectedIndex = index
+            SaveAs(Path.Combine(work, index & ".shp"), 5)
+            Assert.Equal(32 + {26, 22}(index) * 32 + 1, BitConverter.ToInt16(File.ReadAllBytes(Path.Combine(work, index & ".dbf")), 8))
+        Next
     End Sub
 
     <Fact>

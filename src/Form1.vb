@@ -295,9 +295,7 @@ Public Class Form1
         ' for an invalid file. The file's model line sets the Color and Qd flags first, as the MODL
         ' reply does for Download Data.
         Try
-            Dim model_text As String = My.Computer.FileSystem.ReadAllText(OpenFileDialog1.FileName)
-            SM2Cdetected = model_text.Contains("STRIPEMASTER 2 Color")
-            SM2Qddetected = model_text.Contains("STRIPEMASTER 2 Qd")
+            Set_Model_Flags(My.Computer.FileSystem.ReadAllText(OpenFileDialog1.FileName))
         Catch ex As Exception
         End Try
         Call Create_New_Tab(SM2Cdetected Or SM2Qddetected)
@@ -333,6 +331,14 @@ Public Class Form1
             MsgBox(ex.Message)
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Sets the Color and Qd flags from a data file's model text.
+    ''' </summary>
+    Private Sub Set_Model_Flags(ByVal model_text As String)
+        SM2Cdetected = model_text.Contains("STRIPEMASTER 2 Color")
+        SM2Qddetected = model_text.Contains("STRIPEMASTER 2 Qd")
     End Sub
 
     Private Sub ParseHeaderandRecords(ByVal all_data As String)
@@ -778,8 +784,7 @@ Public Class Form1
         Try
             For rowindex = 0 To filegridobject.rowcount - 1
                 If filegridobject.Rows.Item(rowindex).cells(0).value = "Model" Then
-                    SM2Cdetected = filegridobject.Rows.Item(rowindex).cells(1).value.Contains("STRIPEMASTER 2 Color")
-                    SM2Qddetected = filegridobject.Rows.Item(rowindex).cells(1).value.Contains("STRIPEMASTER 2 Qd")
+                    Set_Model_Flags(filegridobject.Rows.Item(rowindex).cells(1).value)
                 End If
             Next
         Catch ex As Exception

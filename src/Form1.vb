@@ -341,7 +341,7 @@ Public Class Form1
         SM2Qddetected = model_text.Contains("STRIPEMASTER 2 Qd")
     End Sub
 
-    Private Sub ParseHeaderandRecords(ByVal all_data As String)
+    Private Sub ParseHeaderandRecords(ByVal all_data As String, Optional ByVal field_separator As String = "")
         Dim all_records() As String
         Dim header_state As Integer = 0
         Dim index As Integer = 0
@@ -376,6 +376,10 @@ Public Class Form1
             Else
                 dropfile_change_string = ";"
             End If
+        End If
+        ' A download passes the instrument's own comma, whatever the options say.
+        If field_separator <> "" Then
+            dropfile_change_string = field_separator
         End If
         Try
             ' Line feeds are dropped and lines are split on CR, so both CRLF and bare CR files
@@ -625,6 +629,10 @@ Public Class Form1
                     l_numc = numberofdatacolumns - 4
                 End If
             Catch ex As Exception
+                ' No model reply: the layout without the four extra columns.
+                SM2Cdetected = False
+                SM2Qddetected = False
+                l_numc = numberofdatacolumns - 4
             End Try
 
             exit_condition = SM2Cdetected Or SM2Qddetected
@@ -679,7 +687,12 @@ Public Class Form1
                             _serialPort.WriteLine("OFAS," + index1.ToString)
                             data_string = data_string + Mid(_serialPort.ReadLine, 6) + vbCr
                         Next
-                        ParseHeaderandRecords(data_string)
+                        ' The instrument sends commas and decimal points whatever this system's
+                        ' settings, so its records are read with the invariant culture.
+                        Dim user_culture = System.Threading.Thread.CurrentThread.CurrentCulture
+                        System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.InvariantCulture
+                        ParseHeaderandRecords(data_string, ",")
+                        System.Threading.Thread.CurrentThread.CurrentCulture = user_culture
                         System.Threading.Thread.Sleep(400)
                     Catch ex As Exception
                         MsgBox(ex.Message)
@@ -790,7 +803,7 @@ Public Class Form1
         Catch ex As Exception
         End Try
         l_num_cols = numberofdatacolumns
-        If SM2Cdetected = False Then
+        If SM2Cdetected = False And SM2Qddetected = False Then
             l_num_cols = numberofdatacolumns - 4
         End If
         If My.Computer.FileSystem.FileExists(app_data_files_location + "\kml_options.txt") Then
@@ -849,7 +862,12 @@ Public Class Form1
             My.Computer.FileSystem.WriteAllText(app_data_files_location + "\saved_files_location.txt", csv_output_file_location, False)
 
             ' FilterIndex is 1-based. CSV, text and all-files share this writer, 4 is KML and 5 is
-            ' the shapefile set.
+            ' the shapefile set. KML and shapefile numbers take decimal points whatever this
+            ' system's settings, so those two are written with the invariant culture.
+            Dim user_culture = System.Threading.Thread.CurrentThread.CurrentCulture
+            If SaveFileDialog1.FilterIndex > 3 Then
+                System.Threading.Thread.CurrentThread.CurrentCulture = System.Globalization.CultureInfo.InvariantCulture
+            End If
             If SaveFileDialog1.FilterIndex = 1 Or SaveFileDialog1.FilterIndex = 2 Or SaveFileDialog1.FilterIndex = 3 Then
                 If My.Computer.FileSystem.FileExists(app_data_files_location + "\csv_options.txt") Then
                     csv_export_options_string = My.Computer.FileSystem.ReadAllText(app_data_files_location + "\csv_options.txt")
@@ -1005,11 +1023,13 @@ Public Class Form1
                             For colindex = 0 To l_num_cols
                                 If colindex = 0 Then
                                     If Not IsNothing(rowindexobj.Cells.Item(kml_col_index_title).Value) Then
-                                        kml_output_file.WriteLine("    <name>" + rowindexobj.Cells.Item(kml_col_index_title).Value.ToString + "</name>")
+                                        kml_output_file.WriteLine("    <name>" + System.Security.SecurityElement.Escape(rowindexobj.Cells.Item(kml_col_index_title).Value.ToString) + "</name>")
                                     Else
                                         kml_output_file.WriteLine("    <name>0</name>")
                                     End If
-                                    kml_output_file.WriteLine("    <description>")
+                                    ' The description's lines are record and header text, kept as
+                                    ' character data so that & and < stay valid XML.
+                                    kml_output_file.WriteLine("    <description><![CDATA[")
                                     kml_output_file.WriteLine("     " + columnheaderage(colindex) & rowindexobj.Cells.Item(colindex).Value)
 
                                 ElseIf colindex = 1 Then
@@ -1176,20 +1196,20 @@ Public Class Form1
                                                 kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
-                                    ElseIf SM2Cdetected And colindex = 22 Then
+                                    ElseIf (SM2Cdetected Or SM2Qddetected) And colindex = 22 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
                                                 kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
-                                    ElseIf SM2Cdetected And colindex = 23 Then
+                                    ElseIf (SM2Cdetected Or SM2Qddetected) And colindex = 23 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
                                                 kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
-                                    ElseIf SM2Cdetected And colindex = 24 Then
-                                    ElseIf SM2Cdetected And colindex = 25 Then
+                                    ElseIf (SM2Cdetected Or SM2Qddetected) And colindex = 24 Then
+                                    ElseIf (SM2Cdetected Or SM2Qddetected) And colindex = 25 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
                                                 kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
@@ -1203,7 +1223,7 @@ bye:
                                 ' the last column, so every column's lines land inside the
                                 ' description first.
                                 If colindex = l_num_cols Then
-                                    kml_output_file.WriteLine("     " + "</description>")
+                                    kml_output_file.WriteLine("     " + "]]></description>")
 
                                     ' Column 14 containing PASS gives green and FAIL gives red.
                                     ' Anything else, or a blank value, stays yellow.
@@ -1251,6 +1271,9 @@ bye:
                     StatusLabel.Update()
                 Catch ex As Exception
                     MsgBox("Row=" & row_record_count & " Index=" & secret_command_index & " " & ex.Message)
+                    If kml_output_file IsNot Nothing Then
+                        kml_output_file.Close()
+                    End If
                 End Try
 
             ElseIf SaveFileDialog1.FilterIndex = 5 Then
@@ -1553,9 +1576,9 @@ bye:
                     MsgBox(ex.Message)
                 End Try
 
-                ' The sibling .shx, .dbf and .prj names are made by replacing ".shp" in the chosen
-                ' path.
-                shp_data_output_location = Replace(SaveFileDialog1.FileName, ".shp", ".shx")
+                ' The sibling .shx, .dbf and .prj names are made by changing the chosen path's
+                ' extension.
+                shp_data_output_location = System.IO.Path.ChangeExtension(SaveFileDialog1.FileName, ".shx")
 
                 Try
                     StatusLabel.Text = "Saving .shx file"
@@ -1565,7 +1588,7 @@ bye:
                     MsgBox(ex.Message)
                 End Try
 
-                shp_data_output_location = Replace(SaveFileDialog1.FileName, ".shp", ".dbf")
+                shp_data_output_location = System.IO.Path.ChangeExtension(SaveFileDialog1.FileName, ".dbf")
 
                 Try
                     StatusLabel.Text = "Saving .dbf file"
@@ -1575,7 +1598,7 @@ bye:
                     MsgBox(ex.Message)
                 End Try
 
-                prj_output_file_string = Replace(SaveFileDialog1.FileName, ".shp", ".prj")
+                prj_output_file_string = System.IO.Path.ChangeExtension(SaveFileDialog1.FileName, ".prj")
 
                 Try
                     StatusLabel.Text = "Saving .prj file"
@@ -1594,6 +1617,7 @@ bye:
 
 
             End If
+            System.Threading.Thread.CurrentThread.CurrentCulture = user_culture
 
         End If
 

@@ -78,12 +78,12 @@ Module Module1
 
     ''' <summary>
     ''' Bytes of one .dbf record less its deletion flag: the sum of the field lengths Button5_Click
-    ''' writes, which follows SM2Cdetected.
+    ''' writes, which follows SM2Cdetected and SM2Qddetected.
     ''' </summary>
     Public ReadOnly Property shapefile_record_length As Integer
         Get
             Dim last As Integer = numberofdatacolumns
-            If SM2Cdetected = False Then
+            If SM2Cdetected = False And SM2Qddetected = False Then
                 last = numberofdatacolumns - 4
             End If
             For index = 0 To last

@@ -32,7 +32,7 @@ Public Class DataFileTests
     End Sub
 
     <Fact>
-    Public Sub AColorAndATouchTabEachSaveAShapefileWithTheirOwnColumns()
+    Public Sub ColorTouchAndQdTabsEachSaveAShapefileWithTheirOwnColumns()
         OpenFile(Path.Combine(data, "color.csv"))
         Assert.Equal(26, Grid("MainDataGrid").ColumnCount)
         Dim saved = Path.Combine(work, "color.csv")
@@ -41,11 +41,16 @@ Public Class DataFileTests
         Assert.EndsWith(",5,0.305,0.321,64.2,188", File.ReadAllLines(saved)(numberoffilerows + 1))
         OpenFile(touch)
         Assert.Equal(22, Grid("MainDataGrid").ColumnCount)
-        For Each index In {0, 1}
+        Dim qd = Path.Combine(work, "qd.csv")
+        File.WriteAllText(qd, File.ReadAllText(Path.Combine(data, "color.csv")).Replace("STRIPEMASTER 2 Color", "STRIPEMASTER 2 Qd"))
+        OpenFile(qd)
+        For Each index In {0, 1, 2}
             main.TabControl1.SelectedIndex = index
             SaveAs(Path.Combine(work, index & ".shp"), 5)
-            Assert.Equal(32 + {26, 22}(index) * 32 + 1, BitConverter.ToInt16(File.ReadAllBytes(Path.Combine(work, index & ".dbf")), 8))
+            Assert.Equal(32 + {26, 22, 26}(index) * 32 + 1, BitConverter.ToInt16(File.ReadAllBytes(Path.Combine(work, index & ".dbf")), 8))
         Next
+        SaveAs(Path.Combine(work, "qd.kml"), 4)
+        Assert.Contains("Qd=188", File.ReadAllText(Path.Combine(work, "qd.kml")))
     End Sub
 
     <Fact>
@@ -117,6 +122,28 @@ Public Class DataFileTests
         Assert.DoesNotContain("(Crosswalk)", description)
         Assert.Contains("(Worn)", marks(1).Element(ns + "description").Value)
         Assert.Contains("(Faded)", marks(1).Element(ns + "description").Value)
+    End Sub
+
+    <Fact>
+    Public Sub KmlAndShapefilePositionsTakeDecimalPointsOnACommaSystem()
+        Dim semicolons = Path.Combine(work, "semicolons.csv")
+        File.WriteAllText(semicolons, File.ReadAllText(touch).Replace(",", ";"))
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            OpenFile(semicolons)
+            SaveAs(Path.Combine(work, "comma.kml"), 4)
+            SaveAs(Path.Combine(work, "comma.shp"), 5)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Dim ns As XNamespace = "http://www.opengis.net/kml/2.2"
+        Dim mark = XDocument.Load(Path.Combine(work, "comma.kml")).Descendants(ns + "Placemark").First()
+        Dim point = mark.Descendants(ns + "Point").Single().Element(ns + "coordinates").Value.Split(","c)
+        Assert.Equal(-122.67613, Double.Parse(point(0), Globalization.CultureInfo.InvariantCulture), 4)
+        Assert.Equal(45.502057, Double.Parse(point(1), Globalization.CultureInfo.InvariantCulture), 4)
+        Assert.Equal(-122.6778, BitConverter.ToDouble(File.ReadAllBytes(Path.Combine(work, "comma.shp")), 36), 4)
+        Assert.Equal(2, BitConverter.ToInt32(File.ReadAllBytes(Path.Combine(work, "comma.dbf")), 4))
     End Sub
 
     <Fact>

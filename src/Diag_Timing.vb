@@ -268,7 +268,7 @@ Public Class Diag_Timing
         ' Only differences of epoch values are used, so the reference date cancels out. Returns -1
         ' as soon as cancelage is True.
         If period_time > 0 Then
-            While delay_time + period_time >= DateTimeToEpoch(Date.Now)
+            While delay_time + period_time > DateTimeToEpoch(Date.Now)
                 SetUIText(Label11, (DateTimeToEpoch(Date.Now) - delay_time).ToString("F1"))
                 If cancelage = True Then
                     Return -1
@@ -282,6 +282,11 @@ Public Class Diag_Timing
 
 
     Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
+        ' A step of 0 would never advance the sweep, so it does not start.
+        If Val(TextBox5.Text) = 0 Or Val(TextBox6.Text) = 0 Then
+            MsgBox("Tx and Rx increments must not be 0")
+            Exit Sub
+        End If
         ' Disabling the start button keeps RunWorkerAsync from being called while the worker is
         ' busy.
         Button6.Enabled = False
@@ -306,9 +311,9 @@ Public Class Diag_Timing
 
         Try
             ' Count of pairs times readings per pair, with warmup flashes not included. Example:
-            ' Tx 30/5+1 = 7, Rx 0/5+1 = 1, 7*1*5 = 35 flashes, *5 s = 175 s = 2 Min, 55 Sec.
-            tx_incs = CInt(TextBox3.Text) / CInt(TextBox5.Text) + 1
-            rx_incs = CInt(TextBox4.Text) / CInt(TextBox6.Text) + 1
+            ' Tx 30\5+1 = 7, Rx 0\5+1 = 1, 7*1*5 = 35 flashes, *5 s = 175 s = 2 Min, 55 Sec.
+            tx_incs = CInt(TextBox3.Text) \ CInt(TextBox5.Text) + 1
+            rx_incs = CInt(TextBox4.Text) \ CInt(TextBox6.Text) + 1
             total_flashes = (tx_incs * rx_incs * CInt(TextBox8.Text))
             total_sec = total_flashes * CInt(TextBox7.Text)
             total_mins = total_sec \ 60
@@ -560,7 +565,7 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
         Dim rx_counter As Integer
 
 
-        ' A step of 0 never advances this loop, so both increments must be non-zero.
+        ' Button6 starts no sweep with a step of 0, which would never advance this loop.
         For tx_counter = start_tx To stop_tx Step iter_tx
 
             _serialPort.WriteLine("MSTD " & tx_counter.ToString)
@@ -659,44 +664,47 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
                 Dim row As Integer
 
                 AddDataGridRow(DataGridView2)
-                row = DataGridView2.Rows.Count - 1
-                ' Test # is the row index and starts at 0.
-                DataGridView2.Rows(row).Cells(0).Value = row
-                DataGridView2.Rows(row).Cells(1).Value = tx_counter
-                DataGridView2.Rows(row).Cells(2).Value = rx_counter
+                ' The row is filled and the best one marked on the UI thread, which owns the grid.
+                Invoke(Sub()
+                    row = DataGridView2.Rows.Count - 1
+                    ' Test # is the row index and starts at 0.
+                    DataGridView2.Rows(row).Cells(0).Value = row
+                    DataGridView2.Rows(row).Cells(1).Value = tx_counter
+                    DataGridView2.Rows(row).Cells(2).Value = rx_counter
 
-                For col_index = 0 To 5
-                    ' Each mean goes to an odd column 3..13 and its deviation to the even column
-                    ' after it, matching the designer column order.
-                    DataGridView2.Rows(row).Cells(2 * col_index + 3).Value = avgs(col_index)
-                    DataGridView2.Rows(row).Cells(2 * col_index + 4).Value = devs(col_index)
-                Next
-                ' Signal to noise is the mean of the first reply field over its own deviation. A
-                ' zero deviation is given 9999 instead of dividing by zero. Example: mean 600,
-                ' deviation 2 gives 300.
-                If DataGridView2.Rows(row).Cells(4).Value = 0 Then
-                    DataGridView2.Rows(row).Cells(15).Value = 9999
-                Else
-                    DataGridView2.Rows(row).Cells(15).Value = DataGridView2.Rows(row).Cells(3).Value / DataGridView2.Rows(row).Cells(4).Value
-                End If
-                ' The whole table is rescanned after each new pair. The strict > keeps the
-                ' earliest row on a tie. If no ratio is above 0, index 0 stays the choice.
-                Dim maxsiglevel As Double = 0
-                For i = 0 To row
-                    If DataGridView2.Rows(i).Cells(15).Value > maxsiglevel Then
-                        maxsiglevel = DataGridView2.Rows(i).Cells(15).Value
-                        max_signal_index = i
-                    End If
-                Next
-
-                For i = 0 To row
-                    If i = max_signal_index Then
-                        DataGridView2.Rows(i).DefaultCellStyle.BackColor = Color.LightSkyBlue
+                    For col_index = 0 To 5
+                        ' Each mean goes to an odd column 3..13 and its deviation to the even column
+                        ' after it, matching the designer column order.
+                        DataGridView2.Rows(row).Cells(2 * col_index + 3).Value = avgs(col_index)
+                        DataGridView2.Rows(row).Cells(2 * col_index + 4).Value = devs(col_index)
+                    Next
+                    ' Signal to noise is the mean of the first reply field over its own deviation. A
+                    ' zero deviation is given 9999 instead of dividing by zero. Example: mean 600,
+                    ' deviation 2 gives 300.
+                    If DataGridView2.Rows(row).Cells(4).Value = 0 Then
+                        DataGridView2.Rows(row).Cells(15).Value = 9999
                     Else
-                        DataGridView2.Rows(i).DefaultCellStyle.BackColor = Color.White
+                        DataGridView2.Rows(row).Cells(15).Value = DataGridView2.Rows(row).Cells(3).Value / DataGridView2.Rows(row).Cells(4).Value
                     End If
+                    ' The whole table is rescanned after each new pair. The strict > keeps the
+                    ' earliest row on a tie. If no ratio is above 0, index 0 stays the choice.
+                    Dim maxsiglevel As Double = 0
+                    For i = 0 To row
+                        If DataGridView2.Rows(i).Cells(15).Value > maxsiglevel Then
+                            maxsiglevel = DataGridView2.Rows(i).Cells(15).Value
+                            max_signal_index = i
+                        End If
+                    Next
 
-                Next
+                    For i = 0 To row
+                        If i = max_signal_index Then
+                            DataGridView2.Rows(i).DefaultCellStyle.BackColor = Color.LightSkyBlue
+                        Else
+                            DataGridView2.Rows(i).DefaultCellStyle.BackColor = Color.White
+                        End If
+
+                    Next
+                End Sub)
 
 
             Next
@@ -707,17 +715,18 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
         _serialPort.WriteLine("MSTD " & tx_counter.ToString)
         readline = _serialPort.ReadLine.ToString
 
+        ' The Tx part is kept here: Label10 itself may not show it yet when Rx is added below.
+        Dim tx_text As String = "Error Setting Transmit Delay"
         If readline.Contains("OK") Then
-            SetUIText(Label10, "Tx Delay = " & tx_counter.ToString)
-        Else
-            SetUIText(Label10, "Error Setting Transmit Delay")
+            tx_text = "Tx Delay = " & tx_counter.ToString
         End If
+        SetUIText(Label10, tx_text)
 
         rx_counter = DataGridView2.Rows(max_signal_index).Cells(2).Value
         _serialPort.WriteLine("MSRD " & rx_counter.ToString)
         readline = _serialPort.ReadLine.ToString
         If readline.Contains("OK") Then
-            SetUIText(Label10, Label10.Text & ", Rx Delay = " & rx_counter.ToString & " have been programmed.")
+            SetUIText(Label10, tx_text & ", Rx Delay = " & rx_counter.ToString & " have been programmed.")
         Else
             SetUIText(Label10, "Error Setting Receive Delay")
         End If

@@ -475,7 +475,7 @@ Public Class Diagnostics
                 End Using
 
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
 
         Else
@@ -712,10 +712,10 @@ Public Class Diagnostics
     End Sub
     ''' <summary>
     ''' The battery type legend is visible only while a cell in the MSBT row is the last one
-    ''' clicked.
+    ''' clicked; a click on a column header (row -1) hides it.
     ''' </summary>
     Private Sub DataGridView1_CellMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseClick
-        If DataGridView1.Rows(e.RowIndex).Cells(0).Value = "MSBT" Then
+        If e.RowIndex >= 0 AndAlso DataGridView1.Rows(e.RowIndex).Cells(0).Value = "MSBT" Then
             Label15_BTT.Show()
         Else
             Label15_BTT.Hide()

@@ -353,6 +353,7 @@ Public Class Firmware_Update
 
         If errCode = -100 Then
             RichTextBox1.Text = RichTextBox1.Text & "Aborted" & vbLf
+            ClosePIC(PicBootS.PortHandle)
             Return
         ElseIf errCode = 1 Then
             RichTextBox1.Text = RichTextBox1.Text & "Old Memory Erased" & vbLf
@@ -408,6 +409,9 @@ Public Class Firmware_Update
             RichTextBox1.Text = RichTextBox1.Text & "Firmware Write Error" & vbLf
 
         End If
+        If errCode <> 1 Then
+            ClosePIC(PicBootS.PortHandle)
+        End If
 
 
     End Sub
@@ -432,7 +436,7 @@ Public Class Firmware_Update
     ''' </summary>
     Public Function EraseRangeDevMem(ByVal AddrL As Integer, ByVal AddrH As Integer) As Short
         Dim index As Integer
-        Dim nBlock As Byte
+        Dim nBlock As Integer
         Dim retCode As Short
 
         ' Set on entry so a 0 left from an earlier run does not abort this one.
@@ -448,9 +452,9 @@ Public Class Firmware_Update
             End If
 
 
-            ' Blocks to erase, from bytes = addresses × DevBytesPerAddr. Example: 0x400 to 0xBFF
-            ' with 2 bytes per address and 2048-byte erase blocks gives 0x800 × 2 / 2048 = 2.
-            nBlock = (AddrH - AddrL + 1) * PicBootS.DevBytesPerAddr / PicBootS.DeviceErsBlock
+            ' Blocks left to erase, from bytes = addresses × DevBytesPerAddr. Example: 0x400 to
+            ' 0xBFF with 2 bytes per address and 2048-byte erase blocks gives 0x800 × 2 / 2048 = 2.
+            nBlock = (AddrH - index + 1) * PicBootS.DevBytesPerAddr / PicBootS.DeviceErsBlock
 
             If nBlock > 255 Then
                 nBlock = 255
@@ -583,7 +587,7 @@ en:
     ''' <summary>
     ''' Converts an Intel HEX file into three text files: program memory as rows of DeviceWrtBlock
     ''' bytes, 16 bytes per line after a 6-digit byte address, and EE and config data one record per
-    ''' line. Returns -1 if the file does not validate, otherwise validHex.
+    ''' line. Returns -1 if the file does not validate or cannot be read, otherwise validHex.
     ''' </summary>
     Public Function ImportP24HEXFile(ByVal InHEXFile As String) As Short
         Dim outDat(511) As Byte
@@ -867,6 +871,11 @@ endhex:
 
         Catch ex As Exception
             MsgBox("Error Reading Hex File")
+            ' The row files may be partial: they are closed, and the update stops.
+            If MEMFile IsNot Nothing Then MEMFile.Close()
+            If EEFile IsNot Nothing Then EEFile.Close()
+            If ConfigFile IsNot Nothing Then ConfigFile.Close()
+            validHex = -1
             Me.Close()
         End Try
 
@@ -1002,6 +1011,7 @@ dierr:
         ' The row file must hold whole packets: a trailing partial packet is never sent. Rows from
         ' ImportP24HEXFile are BlockSize bytes when both use DeviceWrtBlock.
         RdBuf = My.Computer.FileSystem.OpenTextFileReader(app_data_files_location + "\" + InFile)
+        My.Computer.FileSystem.WriteAllText(app_data_files_location + "\" + PicBootS.ErrorLogFile, "", False, System.Text.Encoding.ASCII)
         AbortFlag = 1
         retCode = 1  'set as default to good write
 
@@ -1146,8 +1156,8 @@ dierr:
         Else
             WriteRangeDevMem = retCode
         End If
-        RdBuf.Close()
 endex:
+        RdBuf.Close()
     End Function
 
     ''' <summary>
@@ -1163,9 +1173,9 @@ endex:
         Dim retCode As Short
         Dim LoopFlag As Boolean
 
-        ' Opened with append False on every call, so the log keeps only mismatches from the latest
-        ' block.
-        VerError = My.Computer.FileSystem.OpenTextFileWriter(app_data_files_location + "\" + PicBootS.ErrorLogFile, False, System.Text.Encoding.ASCII)
+        ' Opened with append True, so the log keeps the mismatches of every block since
+        ' WriteRangeDevMem emptied it.
+        VerError = My.Computer.FileSystem.OpenTextFileWriter(app_data_files_location + "\" + PicBootS.ErrorLogFile, True, System.Text.Encoding.ASCII)
 
         ' Each read command is one below its write command: 2 becomes 1, 5 becomes 4.
         picV.BootCmd = picV.BootCmd - 1 '// set to get data
@@ -1263,7 +1273,6 @@ endex:
                 readIdx = readIdx + 2
 
             Loop
-            VerError.Close()
 
             If LoopFlag = False Then
                 VerifyWrite = -12
@@ -1274,6 +1283,7 @@ endex:
         End If
 
 erout:
+        VerError.Close()
     End Function
 
     ''' <summary>
@@ -1462,12 +1472,11 @@ erout:
             End If
 
         Next
-        ' A match leaves the loop with i from 1 to 9; ten polls without "ff" leave i at 11. A
-        ' match on the tenth poll exits with i at 10 and also takes this branch, so success needs
-        ' "ff" within the first nine polls.
-        If i >= 10 Then
+        ' A match leaves the loop with i from 1 to 10; ten polls without "ff" leave i at 11.
+        If i > 10 Then
             RichTextBox1.Text = RichTextBox1.Text & "DISPLAY UPDATE ERROR" & vbLf
             RichTextBox1.Update()
+            _serialPort.Close()
             Exit Sub
         End If
         RichTextBox1.Text = RichTextBox1.Text & vbLf & vbLf & "Uploading New Display-Code" & vbLf & vbLf

@@ -15,12 +15,13 @@ Partial Public Class InstrumentTests
         Return ":" & String.Concat(all.Select(Function(b) b.ToString("X2")))
     End Function
 
-    Private Function Package(checksumRight As Boolean) As String
+    Private Function Package(checksumRight As Boolean, Optional withData As Boolean = True) As String
         Dim folder = Path.Combine(work, "package")
         Directory.CreateDirectory(folder)
         Dim hex = {Record(0, 4, {0, 0}), Record(&H1010, 0, code.Take(16).ToArray()), Record(&H1100, 0, code.Skip(16).Take(16).ToArray()),
                    Record(&H1110, 0, code.Skip(32).ToArray()), ":00000001FF"}
         If Not checksumRight Then hex(2) = hex(2).Substring(0, hex(2).Length - 2) & "00"
+        If Not withData Then hex = {hex(0), hex(4)}
         File.WriteAllText(Path.Combine(folder, "update.hex"), String.Join(vbCrLf, hex) & vbCrLf)
         Dim pdb(93 + 400) As Byte
         ' Two files, at offsets 94 and 394 (big-endian, bytes 78 and 86): 300 and 100 bytes.
@@ -81,9 +82,12 @@ Partial Public Class InstrumentTests
     End Sub
 
     <Fact>
-    Public Sub APackageWithABadHexChecksumIsRefused()
+    Public Sub APackageWithABadHexChecksumOrNoDataIsRefused()
         Dim log = Update(Package(False))
         Assert.Contains("Invalid HEX File = -3", dialogs.Messages)
+        Assert.DoesNotContain("Erasing", log)
+        log = Update(Package(True, False))
+        Assert.Contains("Error Reading Hex File", dialogs.Messages)
         Assert.DoesNotContain("Erasing", log)
     End Sub
 End Class

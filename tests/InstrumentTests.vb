@@ -19,6 +19,7 @@ Partial Public Class InstrumentTests
     End Sub
 
     Public Overrides Sub Dispose()
+        Control.CheckForIllegalCrossThreadCalls = False
         MyBase.Dispose()
         For Each p In {holder, standIn}
             If Not p.HasExited Then p.Kill()
@@ -62,6 +63,21 @@ Partial Public Class InstrumentTests
         Dim saved = Path.Combine(work, "download.csv")
         SaveAs(saved, 1)
         Assert.EndsWith("0.305,0.321,64.2,188", File.ReadAllLines(saved)(numberoffilerows + 1))
+    End Sub
+
+    <Fact>
+    Public Sub DownloadOnACommaSystemReadsTheInstrumentsCommasAndDecimalPoints()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Download(Function(item) item.StartsWith("File 1"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.Equal("STRIPEMASTER 2 Color", Grid("MainFileGrid").Rows(1).Cells(1).Value)
+        Dim records = Grid("MainDataGrid")
+        Assert.Equal(3, records.RowCount)
+        Assert.Equal(3.5, records.Rows(0).Cells(4).Value)
     End Sub
 
     <Fact>
@@ -135,6 +151,9 @@ Partial Public Class InstrumentTests
                                     Dim form = CType(f, Diagnostics)
                                     Dim grid = form.DataGridView1
                                     Dim row = Function(command As String) grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) r.Cells(0).Value = command)
+                                    ' A click on a column header, as Windows reports it (row -1).
+                                    Dim header As New DataGridViewCellMouseEventArgs(1, -1, 5, 5, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+                                    GetType(Diagnostics).GetMethod("DataGridView1_CellMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {grid, header})
                                     form.Button2.PerformClick()
                                     Assert.Equal("100234", row("SERN").Cells(2).Value)
                                     Assert.Equal("1.23", row("SFCR").Cells(2).Value)
@@ -172,6 +191,8 @@ Partial Public Class InstrumentTests
     <Fact>
     Public Sub OptimizeDelaysSweepsMarksAndProgramsTheBestPair()
         Dim verdicts As New List(Of String)
+        ' The sweep runs on a worker thread; the grid is its UI thread's alone.
+        Control.CheckForIllegalCrossThreadCalls = True
         For Each threshold In {"300", "100000"}
             Timing(Sub(form)
                        form.TextBox7.Text = "0"

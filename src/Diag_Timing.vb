@@ -521,8 +521,9 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
     Delegate Sub ObjectClickHandler(ByVal UIObj As Object)
     Private Sub BackgroundWorker1_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         ' Six fields per reply (first index 0..5) by Num to Avg readings. Only columns 0..N-1 are
-        ' filled and averaged. A reply with more than six comma fields, or a non-numeric field,
-        ' throws and ends the sweep as a fault.
+        ' filled and averaged. Fields have decimal points whatever this system's settings. A reply
+        ' with more than six comma fields, or a non-numeric field, throws and ends the sweep as a
+        ' fault.
         Dim all_results(5, TextBox8.Text) As Double
         Dim avgs(5) As Double
         Dim devs(5) As Double
@@ -625,7 +626,7 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
                     Dim i As Integer = 0
                     For Each item In regresults
                         Try
-                            all_results(i, gotnum) = item
+                            all_results(i, gotnum) = Double.Parse(item, Globalization.CultureInfo.InvariantCulture)
                         Catch ex As Exception
                             MsgBox(ex.Message)
                             e.Cancel = True

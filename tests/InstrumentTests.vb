@@ -20,6 +20,7 @@ Partial Public Class InstrumentTests
 
     Public Overrides Sub Dispose()
         Control.CheckForIllegalCrossThreadCalls = False
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = Nothing
         MyBase.Dispose()
         For Each p In {holder, standIn}
             If Not p.HasExited Then p.Kill()
@@ -191,8 +192,9 @@ Partial Public Class InstrumentTests
     <Fact>
     Public Sub OptimizeDelaysSweepsMarksAndProgramsTheBestPair()
         Dim verdicts As New List(Of String)
-        ' The sweep runs on a worker thread; the grid is its UI thread's alone.
+        ' The sweep runs on a worker thread, on a comma system here; the grid is its UI thread's alone.
         Control.CheckForIllegalCrossThreadCalls = True
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("de-DE")
         For Each threshold In {"300", "100000"}
             Timing(Sub(form)
                        form.TextBox7.Text = "0"
@@ -203,6 +205,7 @@ Partial Public Class InstrumentTests
                        Dim rows = form.DataGridView2.Rows.Cast(Of DataGridViewRow)().ToList()
                        Assert.Equal({395, 400, 405, 410, 415, 420, 425}, rows.Select(Function(r) CInt(r.Cells(1).Value)))
                        Assert.Equal(Drawing.Color.LightSkyBlue, rows(4).DefaultCellStyle.BackColor)
+                       Assert.InRange(CDbl(rows(4).Cells(13).Value), 5.0, 10.0)
                        Assert.Equal("415", form.DataGridView1.Rows(0).Cells(2).Value)
                        Assert.Equal("400", form.DataGridView1.Rows(1).Cells(2).Value)
                        verdicts.Add(form.Label14.Text)

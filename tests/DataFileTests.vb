@@ -128,15 +128,10 @@ Public Class DataFileTests
     Public Sub KmlAndShapefilePositionsTakeDecimalPointsOnACommaSystem()
         Dim semicolons = Path.Combine(work, "semicolons.csv")
         File.WriteAllText(semicolons, File.ReadAllText(touch).Replace(",", ";"))
-        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Try
-            OpenFile(semicolons)
-            SaveAs(Path.Combine(work, "comma.kml"), 4)
-            SaveAs(Path.Combine(work, "comma.shp"), 5)
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = culture
-        End Try
+        OpenFile(semicolons)
+        SaveAs(Path.Combine(work, "comma.kml"), 4)
+        SaveAs(Path.Combine(work, "comma.shp"), 5)
         Dim ns As XNamespace = "http://www.opengis.net/kml/2.2"
         Dim mark = XDocument.Load(Path.Combine(work, "comma.kml")).Descendants(ns + "Placemark").First()
         Dim point = mark.Descendants(ns + "Point").Single().Element(ns + "coordinates").Value.Split(","c)

@@ -68,13 +68,8 @@ Partial Public Class InstrumentTests
 
     <Fact>
     Public Sub DownloadOnACommaSystemReadsTheInstrumentsCommasAndDecimalPoints()
-        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Try
-            Download(Function(item) item.StartsWith("File 1"))
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = culture
-        End Try
+        Download(Function(item) item.StartsWith("File 1"))
         Assert.Equal("STRIPEMASTER 2 Color", Grid("MainFileGrid").Rows(1).Cells(1).Value)
         Dim records = Grid("MainDataGrid")
         Assert.Equal(3, records.RowCount)

@@ -9,6 +9,8 @@ Public MustInherit Class ProgramTests
     Protected ReadOnly work As String = Path.Combine(Path.GetTempPath(), "sm-" & Guid.NewGuid().ToString("N"))
     Protected ReadOnly main As Form1
     Protected ReadOnly dialogs As New DialogAnswerer()
+    ' The system's number format, which a test may change to another's.
+    Private ReadOnly culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
     Protected Shared ReadOnly data As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "instrument", "data"))
 
     Protected Sub New()
@@ -63,5 +65,6 @@ Public MustInherit Class ProgramTests
         main.Close()
         main.Dispose()
         Directory.SetCurrentDirectory(Path.GetTempPath())
+        Threading.Thread.CurrentThread.CurrentCulture = culture
     End Sub
 End Class

@@ -67,7 +67,7 @@ Public Class Form1
         ' The KML title list offers only the base column set, columns 0 to numberofdatacolumns -
         ' 4.
         For index = 0 To numberofdatacolumns - 4
-            KML_Options.ComboBox1.Items.Add(columnheaderage(index))
+            KML_Options.ComboBox1.Items.Add(columnheader(index))
         Next
     End Sub
 
@@ -123,9 +123,9 @@ Public Class Form1
 
 
         For index = 0 To l_numc
-            datagridobject.Columns.Add(columnnameage(index), columnheaderage(index))
+            datagridobject.Columns.Add(columnname(index), columnheader(index))
             datagridobject.Columns.Item(index).ReadOnly = True
-            datagridobject.Columns.Item(index).ToolTipText = columntooltipage(index)
+            datagridobject.Columns.Item(index).ToolTipText = columntooltip(index)
         Next
 
         ' The "Empty" placeholder tab is removed as soon as a real tab is added.
@@ -158,9 +158,9 @@ Public Class Form1
 
         ' The splitter drag between the two grids is handled on the tab page itself, in the
         ' 10-pixel gap.
-        AddHandler TabControl1.SelectedTab.MouseDown, AddressOf Mouse_Moveage_Down
-        AddHandler TabControl1.SelectedTab.MouseMove, AddressOf Mouse_Moveage
-        AddHandler TabControl1.SelectedTab.MouseUp, AddressOf Mouse_Moveage_Up
+        AddHandler TabControl1.SelectedTab.MouseDown, AddressOf Splitter_MouseDown
+        AddHandler TabControl1.SelectedTab.MouseMove, AddressOf Splitter_MouseMove
+        AddHandler TabControl1.SelectedTab.MouseUp, AddressOf Splitter_MouseUp
         TabControl1.SelectedTab.Controls.Add(filegridobject)
         tabpageobj.Refresh()
         ' arrange_windows also points the shared filegridobject and datagridobject at this tab's
@@ -193,7 +193,7 @@ Public Class Form1
         TabControl1.SelectedTab.BackColor = Color.White
     End Sub
 
-    Private Sub Mouse_Moveage_Down(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub Splitter_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
         ' The file grid sits at left 0, so its width is also the x position of the gap before the
         ' data grid.
         If e.X > filegridwidth And e.X < filegridwidth + 10 Then
@@ -202,7 +202,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub Mouse_Moveage(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub Splitter_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
         If dragging = True Then
             filegridwidth = e.X
             ' The split is clamped between 50 pixels and the tab width less 50, so neither grid
@@ -227,7 +227,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub Mouse_Moveage_Up(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub Splitter_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
         If dragging = True Then
             dragging = False
             Me.Cursor = Cursors.Default
@@ -273,7 +273,7 @@ Public Class Form1
             ' Every dropped file gets its own tab, passed through the dialog's FileName.
             For Each Filename In files
                 OpenFileDialog1.FileName = Filename
-                Opendatafileage()
+                Opendatafile()
             Next
 
         End If
@@ -287,7 +287,7 @@ Public Class Form1
         End If
     End Sub
 
-    Private Sub Opendatafileage()
+    Private Sub Opendatafile()
         Dim datafolder, filename As String
         Dim index As Integer
 
@@ -394,7 +394,7 @@ Public Class Form1
                     ' header_state stays 0 until a line whose first field equals the first column
                     ' heading. Lines before it are header pairs and lines after it are records.
                     If header_state = 0 Then
-                        If (fields(0) = columnheaderage(0)) Then
+                        If (fields(0) = columnheader(0)) Then
                             header_state = 1
                         Else
                             ' The second line's second field must name a supported model.
@@ -440,7 +440,7 @@ Public Class Form1
                                 ' cell empty without stopping the row.
                                 datagridobject.Rows.Item(inner_index).Cells(kindex).Value = CTypeDynamic(bb, columnsorttype(kindex))
                             Catch ex As Exception
-                                log_info_string = log_info_string + TabControl1.SelectedTab.Text + " Record " + (inner_index + 1).ToString + "," + columnheaderage(kindex) + ", " + ex.Message + vbCr
+                                log_info_string = log_info_string + TabControl1.SelectedTab.Text + " Record " + (inner_index + 1).ToString + "," + columnheader(kindex) + ", " + ex.Message + vbCr
                                 StatusLabel.Update()
                             End Try
                             kindex = kindex + 1
@@ -670,10 +670,10 @@ Public Class Form1
                         ' Mid from position 6 drops the first five characters of the reply, the
                         ' same as for each record below.
                         data_string = Mid(data_string, 6)
-                        ' A heading line is built from columnheaderage so the parser switches from
+                        ' A heading line is built from columnheader so the parser switches from
                         ' header lines to records.
                         For index1 = 0 To l_numc
-                            data_string = data_string + columnheaderage(index1)
+                            data_string = data_string + columnheader(index1)
                             If index1 < l_numc Then
                                 data_string = data_string + ","
                             Else
@@ -768,7 +768,7 @@ Public Class Form1
         OpenFileDialog1.Filter = "CSV Files (*.csv)|*.csv|Text Files (*.txt)|*.txt|All Files (*.*)|*.*"
         OpenFileDialog1.FileName = ""
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-            Opendatafileage()
+            Opendatafile()
         End If
 
     End Sub
@@ -793,7 +793,7 @@ Public Class Form1
         Dim row_record_count As Integer
 
 
-        ' The selected tab's Model line sets the Color and Qd flags, as in Opendatafileage.
+        ' The selected tab's Model line sets the Color and Qd flags, as in Opendatafile.
         Try
             For rowindex = 0 To filegridobject.rowcount - 1
                 If filegridobject.Rows.Item(rowindex).cells(0).value = "Model" Then
@@ -916,12 +916,12 @@ Public Class Form1
                         output_file_stream_writer = New System.IO.StreamWriter(SaveFileDialog1.FileName, False)
                         output_file_stream_writer.NewLine = vbCr & vbLf
                     End If
-                    ' Headings come from columnheaderage by grid column index. The last one is
+                    ' Headings come from columnheader by grid column index. The last one is
                     ' written without a trailing separator.
                     For colindex = 0 To datagridobject.columncount - 2
-                        output_file_stream_writer.Write(columnheaderage(colindex) + csv_regional_decimal_separator)
+                        output_file_stream_writer.Write(columnheader(colindex) + csv_regional_decimal_separator)
                     Next
-                    output_file_stream_writer.WriteLine(columnheaderage(datagridobject.columncount - 1))
+                    output_file_stream_writer.WriteLine(columnheader(datagridobject.columncount - 1))
                     For rowindex = 0 To datagridobject.rowcount - 1
                         For colindex = 0 To datagridobject.columncount - 2
                             output_file_stream_writer.Write(datagridobject.Rows.Item(rowindex).cells(colindex).value & csv_regional_decimal_separator)
@@ -1030,12 +1030,12 @@ Public Class Form1
                                     ' The description's lines are record and header text, kept as
                                     ' character data so that & and < stay valid XML.
                                     kml_output_file.WriteLine("    <description><![CDATA[")
-                                    kml_output_file.WriteLine("     " + columnheaderage(colindex) & rowindexobj.Cells.Item(colindex).Value)
+                                    kml_output_file.WriteLine("     " + columnheader(colindex) & rowindexobj.Cells.Item(colindex).Value)
 
                                 ElseIf colindex = 1 Then
                                     If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                         If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then
-                                            kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                            kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                         End If
                                     End If
 
@@ -1066,10 +1066,10 @@ Public Class Form1
                                             MsgBox("Error Reading Longitude on Record Number " + row_record_count.ToString + "  " + ex.Message)
                                         End Try
 
-                                        kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" & rowindexobj.Cells.Item(colindex).Value)
-                                        kml_output_file.WriteLine("     " + columnheaderage(colindex - 1) + "=" & rowindexobj.Cells.Item(colindex - 1).Value)
+                                        kml_output_file.WriteLine("     " + columnheader(colindex) + "=" & rowindexobj.Cells.Item(colindex).Value)
+                                        kml_output_file.WriteLine("     " + columnheader(colindex - 1) + "=" & rowindexobj.Cells.Item(colindex - 1).Value)
                                     ElseIf colindex = 4 Then 'Accuracy of the data
-                                        kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                        kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                         ' Converts the accuracy in metres to degrees. One degree
                                         ' of latitude is taken as 111325 m, and longitude degrees
                                         ' shrink with cos(latitude). For example, 5 m at 45
@@ -1079,25 +1079,25 @@ Public Class Form1
                                         accuracy_multiplier = (rowindexobj.Cells.Item(colindex).Value / 111325) / Math.Cos(latitude_string * Math.PI / 180)
                                         ellaccuracy = rowindexobj.Cells.Item(colindex).Value / 111325
                                     ElseIf colindex = 5 Then
-                                        kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                        kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                     ElseIf colindex = 6 Then
-                                        kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                        kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                     ElseIf colindex = 7 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" & rowindexobj.Cells.Item(colindex).Value)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" & rowindexobj.Cells.Item(colindex).Value)
                                             End If
                                         End If
                                     ElseIf colindex = 8 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
                                     ElseIf colindex = 9 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" & rowindexobj.Cells.Item(colindex).Value)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" & rowindexobj.Cells.Item(colindex).Value)
                                             End If
                                         End If
                                     ElseIf colindex = 10 Then
@@ -1117,25 +1117,25 @@ Public Class Form1
                                     ElseIf colindex = 11 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
                                     ElseIf colindex = 12 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
                                     ElseIf colindex = 13 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
                                     ElseIf colindex = 14 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
 
                                                 If rowindexobj.Cells.Item(colindex).Value.ToString.Contains("PASS") Then
                                                     closure = 1
@@ -1147,31 +1147,31 @@ Public Class Form1
                                     ElseIf colindex = 15 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
                                     ElseIf colindex = 16 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
                                     ElseIf colindex = 17 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
                                     ElseIf colindex = 18 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
                                     ElseIf colindex = 19 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
 
@@ -1193,26 +1193,26 @@ Public Class Form1
                                     ElseIf colindex = 21 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
                                     ElseIf (SM2Cdetected Or SM2Qddetected) And colindex = 22 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
                                     ElseIf (SM2Cdetected Or SM2Qddetected) And colindex = 23 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
                                     ElseIf (SM2Cdetected Or SM2Qddetected) And colindex = 24 Then
                                     ElseIf (SM2Cdetected Or SM2Qddetected) And colindex = 25 Then
                                         If Not IsNothing(rowindexobj.Cells.Item(colindex).Value) Then
                                             If rowindexobj.Cells.Item(colindex).Value.ToString <> "" Then 'only write non-blank values
-                                                kml_output_file.WriteLine("     " + columnheaderage(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
+                                                kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
                                             End If
                                         End If
 

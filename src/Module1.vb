@@ -23,9 +23,9 @@ Module Module1
     ''' Columns 0 to numberofdatacolumns for the Color and Qd models, four fewer for the others.
     ''' </summary>
     Public Const numberofdatacolumns As Integer = 25
-    Public columnheaderage(numberofdatacolumns) As String
-    Public columnnameage(numberofdatacolumns) As String
-    Public columntooltipage(numberofdatacolumns) As String
+    Public columnheader(numberofdatacolumns) As String
+    Public columnname(numberofdatacolumns) As String
+    Public columntooltip(numberofdatacolumns) As String
     Public columnsorttype(numberofdatacolumns) As Type
     Public dbf_field_name(numberofdatacolumns) As String
     Public dbf_field_length(numberofdatacolumns) As Integer
@@ -64,9 +64,9 @@ Module Module1
 
         app_data_files_location = app_path & "\data_files"
         For index = 0 To numberofdatacolumns
-            columnheaderage(index) = headings(index)
-            columnnameage(index) = names(index)
-            columntooltipage(index) = headings(index)
+            columnheader(index) = headings(index)
+            columnname(index) = names(index)
+            columntooltip(index) = headings(index)
             columnsorttype(index) = GetType(String)
             dbf_field_name(index) = names(index)
             dbf_field_length(index) = lengths(index)

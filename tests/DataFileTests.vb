@@ -188,9 +188,9 @@ Public Class DataFileTests
         Dim page = main.TabControl1.SelectedTab
         Dim width = Grid("MainFileGrid").Width
         Dim mouse = Sub(name As String, x As Integer) GetType(Form1).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main, {page, New MouseEventArgs(MouseButtons.Left, 1, x, 100, 0)})
-        mouse("Mouse_Moveage_Down", width + 5)
-        mouse("Mouse_Moveage", width + 120)
-        mouse("Mouse_Moveage_Up", width + 120)
+        mouse("Splitter_MouseDown", width + 5)
+        mouse("Splitter_MouseMove", width + 120)
+        mouse("Splitter_MouseUp", width + 120)
         Assert.Equal(width + 120, Grid("MainFileGrid").Width)
         Assert.Equal(width + 130, Grid("MainDataGrid").Left)
         main.TabControl1.SelectedIndex = 1

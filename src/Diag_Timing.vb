@@ -7,19 +7,19 @@ Public Class Diag_Timing
     Public noresponsecolor As Color
     Public basecolor As Color
     Public rowselected As Integer
-    Public cancelage As Boolean
+    Public cancel_requested As Boolean
     Public delay_time As Double
     Private all_textboxes As TextBox()
     ''' <summary>
     ''' Two commands. The array index equals the row index in DataGridView1.
     ''' </summary>
-    Private diagnostics_commands(1) As commandage
+    Private diagnostics_commands(1) As device_command
     Private readline As String
     ''' <summary>
     ''' One command row. The set and get flags decide whether Button11 or Button3 may send it, and
     ''' max_val_length caps the entered value.
     ''' </summary>
-    Structure commandage
+    Structure device_command
         Public command As String
         Public description As String
         Public max_val_length As Integer
@@ -27,7 +27,7 @@ Public Class Diag_Timing
         Public getcommand As Boolean
     End Structure
 
-    Private Sub Diagnostics_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Diag_Timing_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         all_textboxes = New TextBox() {TextBox1, TextBox2, TextBox3, TextBox4, TextBox5, TextBox6, TextBox7, TextBox8, TextBox9, TextBox10}
         Dim row As Integer
         Dim col As Integer
@@ -90,7 +90,7 @@ Public Class Diag_Timing
 
 
 
-    Private Sub Form1_Closing(ByVal sender As Object,
+    Private Sub Diag_Timing_Closing(ByVal sender As Object,
                               ByVal e As System.ComponentModel.CancelEventArgs) _
             Handles MyBase.Closing
 
@@ -238,7 +238,7 @@ Public Class Diag_Timing
 
     End Sub
 
-    Private Sub Diagnostics_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub Diag_Timing_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
 
         If _serialPort.IsOpen = True Then
             _serialPort.Close()
@@ -254,7 +254,7 @@ Public Class Diag_Timing
 
     Public Function DateTimeToEpoch(ByVal DateTimeValue As Date) As Int32
         Try
-            ' Whole seconds as Int32. The wait in delayage therefore has one-second resolution.
+            ' Whole seconds as Int32. The wait in wait_period therefore has one-second resolution.
             ' Returns -1 on overflow.
             Return DateTimeValue.Subtract(CDate("1.1.1970 00:00:00")).TotalSeconds
         Catch ex As OverflowException
@@ -262,15 +262,15 @@ Public Class Diag_Timing
         End Try
     End Function
 
-    Private Function delayage(period_time As Integer)
+    Private Function wait_period(period_time As Integer)
         ' Waits until period_time seconds have passed since the last stamp, polling every 100 ms.
         ' It then restamps, so flashes are spaced by the period measured from the previous flash.
         ' Only differences of epoch values are used, so the reference date cancels out. Returns -1
-        ' as soon as cancelage is True.
+        ' as soon as cancel_requested is True.
         If period_time > 0 Then
             While delay_time + period_time > DateTimeToEpoch(Date.Now)
                 SetUIText(Label11, (DateTimeToEpoch(Date.Now) - delay_time).ToString("F1"))
-                If cancelage = True Then
+                If cancel_requested = True Then
                     Return -1
                 End If
                 Threading.Thread.Sleep(100)
@@ -530,13 +530,13 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
         Dim count_delay As Integer
 
         count_delay = TextBox7.Text
-        cancelage = False
+        cancel_requested = False
         Dim col_index As Integer = 0
         ' The longer read timeout covers flash replies during the sweep. It is put back at the end
         ' of a completed run.
         _serialPort.ReadTimeout = long_timeout
         ' A period of 0 only stamps the clock, so the first warmup flash goes out without a wait.
-        delayage(0)
+        wait_period(0)
         Dim max_signal_index As Integer
         Dim gotnum As Integer
         SetUIText(Label10, "Warming Up Flash Tube")
@@ -552,7 +552,7 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
             End If
             _serialPort.WriteLine("DFIR")
             readline = _serialPort.ReadLine.ToString
-            If delayage(count_delay) = -1 Then
+            If wait_period(count_delay) = -1 Then
                 Return
             End If
         Next
@@ -638,7 +638,7 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
                         End Try
                         i = i + 1
                     Next
-                    If delayage(count_delay) = -1 Then
+                    If wait_period(count_delay) = -1 Then
                         Return
                     End If
                 Next
@@ -748,7 +748,7 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
         EnableObject(Button6)
         _serialPort.ReadTimeout = standard_timeout
     End Sub
-    Private Sub Diagnostics_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
+    Private Sub Diag_Timing_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
 
         DataGridView2.Height = Label14.Top - DataGridView2.Top - 10
         DataGridView2.Width = Label11.Right - Label10.Left

@@ -13,7 +13,7 @@ Public Class Diagnostics
     Public noresponsecolor As Drawing.Color
     Public basecolor As Drawing.Color
     Public rowselected As Integer
-    Public cancelage As Boolean
+    Public cancel_requested As Boolean
     Public delay_time As Double
     Dim all_textboxes() As TextBox
     ''' <summary>
@@ -21,7 +21,7 @@ Public Class Diagnostics
     ''' value typed in the grid, and the two flags decide whether Set Value and Get Value may send
     ''' it.
     ''' </summary>
-    Public Structure commandage
+    Public Structure device_command
         Dim command As String
         Dim description As String
         Dim max_val_length As Integer
@@ -32,7 +32,7 @@ Public Class Diagnostics
     ''' Fifteen entries, indexes 0 to 14. Grid row i always describes entry i, and Set All, Read
     ''' All, the length check and file load and save all rely on that match.
     ''' </summary>
-    Dim diagnostics_commands(14) As commandage
+    Dim diagnostics_commands(14) As device_command
     Dim readline As String
 
     Private Sub Diagnostics_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -169,7 +169,7 @@ Public Class Diagnostics
     ''' Both this handler and FormClosed close the port. The IsOpen check lets whichever runs second
     ''' do nothing.
     ''' </summary>
-    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+    Private Sub Diagnostics_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Try
             If _serialPort.IsOpen = True Then
                 _serialPort.Close()

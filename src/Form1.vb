@@ -12,7 +12,7 @@ Public Class Form1
 
 
     Private Sub arrange_windows()
-        Dim iobject As Control
+        Dim page_control As Control
 
         ' Leaves room for the picture box plus a 32-pixel margin on the right.
         TableLayoutPanel1.Width = Me.Width - TableLayoutPanel1.Left - PictureBox1.Width - 32
@@ -26,24 +26,24 @@ Public Class Form1
 
 
         If TabControl1.TabCount > 0 Then
-            For Each iobject In TabControl1.SelectedTab.Controls
-                If iobject.Name = "MainDataGrid" Then
+            For Each page_control In TabControl1.SelectedTab.Controls
+                If page_control.Name = "MainDataGrid" Then
                     ' The shared grid references always follow the selected tab, which is why a
                     ' tab change rearranges the windows.
-                    datagridobject = iobject
-                    iobject.Height = TabControl1.Height - iobject.Top - 25
-                    iobject.Width = TabControl1.Width - iobject.Left - 10
+                    datagridobject = page_control
+                    page_control.Height = TabControl1.Height - page_control.Top - 25
+                    page_control.Width = TabControl1.Width - page_control.Left - 10
 
                 End If
-                If iobject.Name = "MainFileGrid" Then
-                    iobject.Height = TabControl1.Height - iobject.Top - 25
-                    filegridobject = iobject
+                If page_control.Name = "MainFileGrid" Then
+                    page_control.Height = TabControl1.Height - page_control.Top - 25
+                    filegridobject = page_control
                     filegridwidth = filegridobject.width
                 End If
                 ' Keeps the close button in the tab's top-right corner after a resize.
-                If iobject.Name = "Close-da-tab" Then
-                    iobject.Left = TabControl1.Width - iobject.Width - 10
-                    iobject.Top = 0
+                If page_control.Name = "Close-da-tab" Then
+                    page_control.Left = TabControl1.Width - page_control.Width - 10
+                    page_control.Top = 0
                 End If
 
             Next
@@ -129,9 +129,9 @@ Public Class Form1
         Next
 
         ' The "Empty" placeholder tab is removed as soon as a real tab is added.
-        For Each tabobjj In TabControl1.TabPages
-            If tabobjj.Text = "Empty" Then
-                tabobjj.Dispose()
+        For Each tab_page In TabControl1.TabPages
+            If tab_page.Text = "Empty" Then
+                tab_page.Dispose()
             End If
         Next
 
@@ -346,9 +346,9 @@ Public Class Form1
         Dim header_state As Integer = 0
         Dim index As Integer = 0
         Dim inner_index As Integer
-        Dim kindex, l_datacolumns As Integer
-        Dim dropfile_change_string As String
-        Dim bb As String
+        Dim column_index, l_datacolumns As Integer
+        Dim separator As String
+        Dim field As String
 
         l_datacolumns = numberofdatacolumns
         ' Files from instruments other than Color or Qd have four fewer columns.
@@ -361,25 +361,25 @@ Public Class Form1
             csv_options_string = My.Computer.FileSystem.ReadAllText(app_data_files_location + "\csv_options.txt")
             If csv_options_string.Contains("REGIONAL_ENCODING=DEFAULT") Then
                 If System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator = "." Then
-                    dropfile_change_string = ","
+                    separator = ","
                 Else
-                    dropfile_change_string = ";"
+                    separator = ";"
                 End If
             ElseIf csv_options_string.Contains("REGIONAL_ENCODING=COMMA") Then
-                dropfile_change_string = ","
+                separator = ","
             Else
-                dropfile_change_string = ";"
+                separator = ";"
             End If
         Else
             If System.Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator = "." Then
-                dropfile_change_string = ","
+                separator = ","
             Else
-                dropfile_change_string = ";"
+                separator = ";"
             End If
         End If
         ' A download passes the instrument's own comma, whatever the options say.
         If field_separator <> "" Then
-            dropfile_change_string = field_separator
+            separator = field_separator
         End If
         Try
             ' Line feeds are dropped and lines are split on CR, so both CRLF and bare CR files
@@ -388,7 +388,7 @@ Public Class Form1
             all_records = Split(all_data, vbCr)
             index = LBound(all_records)
             While index <= UBound(all_records)
-                Dim fields() As String = Split(all_records(index), dropfile_change_string)
+                Dim fields() As String = Split(all_records(index), separator)
                 ' Blank lines are skipped in both states.
                 If fields(0).Length > 0 Then
                     ' header_state stays 0 until a line whose first field equals the first column
@@ -410,40 +410,40 @@ Public Class Form1
                                 End If
                             End If
                             inner_index = filegridobject.Rows.Add()
-                            kindex = 0
+                            column_index = 0
 
                             ' Only the first two fields of a header line are kept, as the
                             ' description and the value.
-                            For Each bb In fields
-                                If kindex > 1 Then
+                            For Each field In fields
+                                If column_index > 1 Then
                                     Exit For
                                 End If
-                                filegridobject.Rows.Item(inner_index).Cells(kindex).Value = bb
-                                kindex = kindex + 1
+                                filegridobject.Rows.Item(inner_index).Cells(column_index).Value = field
+                                column_index = column_index + 1
                             Next
                         End If
                     ElseIf header_state = 1 Then
                         inner_index = datagridobject.Rows.Add()
                         StatusLabel.Text = "Processing Record " + (inner_index + 1).ToString
                         StatusLabel.Update()
-                        kindex = 0
+                        column_index = 0
 
-                        For Each bb In fields
+                        For Each field In fields
                             ' Fields past l_datacolumns are ignored, so extra trailing separators
                             ' do no harm.
-                            If kindex > l_datacolumns Then
+                            If column_index > l_datacolumns Then
                                 Exit For
                             End If
                             Try
                                 ' Each value is converted to the column's sort type so the grid
                                 ' sorts numerically. A failed conversion is logged and leaves the
                                 ' cell empty without stopping the row.
-                                datagridobject.Rows.Item(inner_index).Cells(kindex).Value = CTypeDynamic(bb, columnsorttype(kindex))
+                                datagridobject.Rows.Item(inner_index).Cells(column_index).Value = CTypeDynamic(field, columnsorttype(column_index))
                             Catch ex As Exception
-                                log_info_string = log_info_string + TabControl1.SelectedTab.Text + " Record " + (inner_index + 1).ToString + "," + columnheader(kindex) + ", " + ex.Message + vbCr
+                                log_info_string = log_info_string + TabControl1.SelectedTab.Text + " Record " + (inner_index + 1).ToString + "," + columnheader(column_index) + ", " + ex.Message + vbCr
                                 StatusLabel.Update()
                             End Try
-                            kindex = kindex + 1
+                            column_index = column_index + 1
                         Next
 
                     End If
@@ -590,7 +590,7 @@ Public Class Form1
         Dim receiveBuffer As String
         Dim data_string As String
         Dim number_of_data_rows As Integer
-        Dim exit_condition As Boolean
+        Dim extended_model As Boolean
         Dim l_numc As Integer
 
 
@@ -613,7 +613,7 @@ Public Class Form1
             Catch ex As Exception
             End Try
             Try
-                receiveBuffer = _serialPort.ReadLine().ToString()
+                receiveBuffer = _serialPort.ReadLine()
                 If receiveBuffer.Contains("Stripemaster 2 Color") Then
                     SM2Cdetected = True
                 Else
@@ -635,13 +635,13 @@ Public Class Form1
                 l_numc = numberofdatacolumns - 4
             End Try
 
-            exit_condition = SM2Cdetected Or SM2Qddetected
+            extended_model = SM2Cdetected Or SM2Qddetected
 
             ' Fifty file slots. files_to_upload(index) holds the record count for file number
             ' index + 1, and zero skips that slot.
             For index = 0 To 49
                 If files_to_upload(index) > 0 Then
-                    Create_New_Tab(exit_condition)
+                    Create_New_Tab(extended_model)
                     TabControl1.SelectedTab.Text = "File " & (index + 1).ToString
                     Try
                         StatusLabel.Text = "Uploading File " + (index + 1).ToString + " Header"
@@ -656,7 +656,7 @@ Public Class Form1
                         data_string = ""
                         _serialPort.WriteLine("OFHS")
                         ' Extended models send three more header lines in reply to OFHS.
-                        If exit_condition Then
+                        If extended_model Then
                             number_of_data_rows = numberoffilerows
                         Else
                             number_of_data_rows = numberoffilerows - 3
@@ -721,11 +721,11 @@ Public Class Form1
         Configure.ShowDialog()
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Clear_File_Memory_Button.Click
-        Dim bb As DialogResult
+    Private Sub Clear_File_Memory_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Clear_File_Memory_Button.Click
+        Dim answer As DialogResult
 
-        bb = Clear_Memory_Dialog.ShowDialog()
-        If bb = Windows.Forms.DialogResult.OK Then
+        answer = Clear_Memory_Dialog.ShowDialog()
+        If answer = Windows.Forms.DialogResult.OK Then
             If openserialport() = -1 Then
                 Exit Sub
             End If
@@ -744,7 +744,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Configure.StartPosition = FormStartPosition.CenterParent
         Configure.ShowDialog()
     End Sub
@@ -788,7 +788,7 @@ Public Class Form1
         Dim main_data_lat, main_data_long As Double
         Dim l_num_cols As Integer
         Dim kml_labels_symbol As String
-        Dim closure As Integer
+        Dim pass_fail As Integer
         Dim kml_output_file As System.IO.StreamWriter
         Dim row_record_count As Integer
 
@@ -938,7 +938,7 @@ Public Class Form1
                 Dim latitude_string As String
                 Dim longitude_string As String
                 Dim accuracy_multiplier As Double
-                Dim lineindex As Integer
+                Dim angle As Integer
                 Dim ellaccuracy As Double
 
                 Try
@@ -991,7 +991,7 @@ Public Class Form1
                     For Each rowindexobj As DataGridViewRow In datagridobject.rows
                         StatusLabel.Text = "Processing Record " + row_record_count.ToString
                         StatusLabel.Update()
-                        closure = 0
+                        pass_fail = 0
                         main_data_lat = 0
                         ' Plain numbers pass CDbl directly. Degree-minute text throws, and the
                         ' catch then tells a zeroed position apart from a real one.
@@ -1019,7 +1019,7 @@ Public Class Form1
                             kml_labels_symbol = ""
                             latitude_string = " "
                             longitude_string = " "
-                            closure = 0
+                            pass_fail = 0
                             For colindex = 0 To l_num_cols
                                 If colindex = 0 Then
                                     If Not IsNothing(rowindexobj.Cells.Item(kml_col_index_title).Value) Then
@@ -1138,9 +1138,9 @@ Public Class Form1
                                                 kml_output_file.WriteLine("     " + columnheader(colindex) + "=" + rowindexobj.Cells.Item(colindex).Value.ToString)
 
                                                 If rowindexobj.Cells.Item(colindex).Value.ToString.Contains("PASS") Then
-                                                    closure = 1
+                                                    pass_fail = 1
                                                 ElseIf rowindexobj.Cells.Item(colindex).Value.ToString.Contains("FAIL") Then
-                                                    closure = 2
+                                                    pass_fail = 2
                                                 End If
                                             End If
                                         End If
@@ -1227,9 +1227,9 @@ bye:
 
                                     ' Column 14 containing PASS gives green and FAIL gives red.
                                     ' Anything else, or a blank value, stays yellow.
-                                    If closure = 1 Then
+                                    If pass_fail = 1 Then
                                         kml_output_file.WriteLine("     " + "<styleUrl>#Style-Green</styleUrl>")
-                                    ElseIf closure = 2 Then
+                                    ElseIf pass_fail = 2 Then
                                         kml_output_file.WriteLine("     " + "<styleUrl>#Style-Red</styleUrl>")
                                     Else
                                         kml_output_file.WriteLine("     " + "<styleUrl>#Style-Yellow</styleUrl>")
@@ -1249,8 +1249,8 @@ bye:
                                         ' 37 points from 0 to 360 degrees in 10-degree steps, so
                                         ' the first and last coincide and the accuracy ellipse
                                         ' closes.
-                                        For lineindex = 0 To 360 Step 10
-                                            kml_output_file.WriteLine("          " + (CDbl(longitude_string) + accuracy_multiplier * Math.Cos(CDbl(lineindex * Math.PI / 180.0))).ToString + "," + (CDbl(latitude_string) + ellaccuracy * Math.Sin(CDbl(lineindex * Math.PI / 180.0))).ToString + ",0")
+                                        For angle = 0 To 360 Step 10
+                                            kml_output_file.WriteLine("          " + (CDbl(longitude_string) + accuracy_multiplier * Math.Cos(angle * Math.PI / 180.0)).ToString + "," + (CDbl(latitude_string) + ellaccuracy * Math.Sin(angle * Math.PI / 180.0)).ToString + ",0")
                                         Next
                                         kml_output_file.WriteLine("        " + "</coordinates>")
                                         kml_output_file.WriteLine("      " + "</LineString>")
@@ -1284,8 +1284,8 @@ bye:
                 Dim field_index As Integer
                 Dim char_index As Integer
                 Dim shx_address_pointer As Long
-                Dim small_int1 As Short
-                Dim led3 As Byte
+                Dim short_value As Short
+                Dim byte_value As Byte
                 Dim cur_long_min, cur_long_max, cur_lat_min, cur_lat_max As Double
                 Dim prj_output_file As System.IO.StreamWriter
                 Dim prj_output_file_string As String
@@ -1306,18 +1306,18 @@ bye:
 
                 dbf_address_pointer = 8
                 ' Header length at byte 8 counts the terminator byte, hence plus one.
-                small_int1 = dbf_header_length + 1
-                For Each led3 In System.BitConverter.GetBytes(small_int1)
-                    dbf_byte_array(dbf_address_pointer) = led3
+                short_value = dbf_header_length + 1
+                For Each byte_value In System.BitConverter.GetBytes(short_value)
+                    dbf_byte_array(dbf_address_pointer) = byte_value
                     dbf_address_pointer = dbf_address_pointer + 1
                 Next
 
                 ' Record length at byte 10 counts the one-byte deletion flag in front of each
                 ' record. The sum of dbf_field_length over the written fields has to equal
                 ' shapefile_record_length, or records drift out of line with the header.
-                small_int1 = shapefile_record_length + 1
-                For Each led3 In System.BitConverter.GetBytes(small_int1)
-                    dbf_byte_array(dbf_address_pointer) = led3
+                short_value = shapefile_record_length + 1
+                For Each byte_value In System.BitConverter.GetBytes(short_value)
+                    dbf_byte_array(dbf_address_pointer) = byte_value
                     dbf_address_pointer = dbf_address_pointer + 1
                 Next
 
@@ -1352,17 +1352,17 @@ bye:
 
                 ' File code 9994, big-endian. The .shp and .shx headers are byte-identical until
                 ' the length field, so one pointer fills both.
-                For Each led3 In ReverseBytes(System.BitConverter.GetBytes(9994))
-                    shp_byte_array(shp_address_pointer) = led3
-                    shx_byte_array(shp_address_pointer) = led3
+                For Each byte_value In ReverseBytes(System.BitConverter.GetBytes(9994))
+                    shp_byte_array(shp_address_pointer) = byte_value
+                    shx_byte_array(shp_address_pointer) = byte_value
                     shp_address_pointer = shp_address_pointer + 1
                 Next
 
                 ' Five unused big-endian zero integers fill bytes 4 to 23.
                 For char_index = 1 To 5
-                    For Each led3 In ReverseBytes(System.BitConverter.GetBytes(0))
-                        shp_byte_array(shp_address_pointer) = led3
-                        shx_byte_array(shp_address_pointer) = led3
+                    For Each byte_value In ReverseBytes(System.BitConverter.GetBytes(0))
+                        shp_byte_array(shp_address_pointer) = byte_value
+                        shx_byte_array(shp_address_pointer) = byte_value
                         shp_address_pointer = shp_address_pointer + 1
                     Next
                 Next
@@ -1372,16 +1372,16 @@ bye:
                 shp_address_pointer = shp_address_pointer + 4
 
                 ' Version 1000 at byte 28, little-endian.
-                For Each led3 In System.BitConverter.GetBytes(1000)
-                    shp_byte_array(shp_address_pointer) = led3
-                    shx_byte_array(shp_address_pointer) = led3
+                For Each byte_value In System.BitConverter.GetBytes(1000)
+                    shp_byte_array(shp_address_pointer) = byte_value
+                    shx_byte_array(shp_address_pointer) = byte_value
                     shp_address_pointer = shp_address_pointer + 1
                 Next
                 ' Shape type 1 (Point) at byte 32. Every record written below must be a point to
                 ' match it.
-                For Each led3 In System.BitConverter.GetBytes(1)
-                    shp_byte_array(shp_address_pointer) = led3
-                    shx_byte_array(shp_address_pointer) = led3
+                For Each byte_value In System.BitConverter.GetBytes(1)
+                    shp_byte_array(shp_address_pointer) = byte_value
+                    shx_byte_array(shp_address_pointer) = byte_value
                     shp_address_pointer = shp_address_pointer + 1
                 Next
 
@@ -1464,26 +1464,26 @@ bye:
                         ' The index entry holds the record's offset in the .shp file, in 16-bit
                         ' words. The header is 50 words and each point record is 14 words, so the
                         ' third point sits at 50 + 2 * 14 = 78 words (byte 156).
-                        For Each led3 In ReverseBytes(System.BitConverter.GetBytes(50 + ((row_record_count - 1) * 14)))
-                            shx_byte_array(shx_address_pointer) = led3
+                        For Each byte_value In ReverseBytes(System.BitConverter.GetBytes(50 + ((row_record_count - 1) * 14)))
+                            shx_byte_array(shx_address_pointer) = byte_value
                             shx_address_pointer = shx_address_pointer + 1
                         Next
-                        For Each led3 In ReverseBytes(System.BitConverter.GetBytes(row_record_count))
-                            shp_byte_array(shp_address_pointer) = led3
+                        For Each byte_value In ReverseBytes(System.BitConverter.GetBytes(row_record_count))
+                            shp_byte_array(shp_address_pointer) = byte_value
                             shp_address_pointer = shp_address_pointer + 1
                         Next
                         ' Content length is 10 words (20 bytes): the shape type plus two doubles.
                         ' It is big-endian, and the same value goes into the index entry.
-                        For Each led3 In ReverseBytes(System.BitConverter.GetBytes(10))
-                            shp_byte_array(shp_address_pointer) = led3
-                            shx_byte_array(shx_address_pointer) = led3
+                        For Each byte_value In ReverseBytes(System.BitConverter.GetBytes(10))
+                            shp_byte_array(shp_address_pointer) = byte_value
+                            shx_byte_array(shx_address_pointer) = byte_value
                             shx_address_pointer = shx_address_pointer + 1
                             shp_address_pointer = shp_address_pointer + 1
                         Next
                         ' The shape type inside a record is little-endian, unlike the big-endian
                         ' record number and length just before it.
-                        For Each led3 In System.BitConverter.GetBytes(1)
-                            shp_byte_array(shp_address_pointer) = led3
+                        For Each byte_value In System.BitConverter.GetBytes(1)
+                            shp_byte_array(shp_address_pointer) = byte_value
                             shp_address_pointer = shp_address_pointer + 1
                         Next
                         main_data_long = Convert_Data_2_Decimal(rowindexobj.Cells.Item(3).Value)
@@ -1494,8 +1494,8 @@ bye:
                             cur_long_max = main_data_long
                         End If
                         ' X comes before Y, so longitude is written first, then latitude.
-                        For Each led3 In System.BitConverter.GetBytes(main_data_long)
-                            shp_byte_array(shp_address_pointer) = led3
+                        For Each byte_value In System.BitConverter.GetBytes(main_data_long)
+                            shp_byte_array(shp_address_pointer) = byte_value
                             shp_address_pointer = shp_address_pointer + 1
                         Next
                         main_data_lat = Convert_Data_2_Decimal(rowindexobj.Cells.Item(2).Value)
@@ -1505,8 +1505,8 @@ bye:
                         If cur_lat_max < main_data_lat Then
                             cur_lat_max = main_data_lat
                         End If
-                        For Each led3 In System.BitConverter.GetBytes(main_data_lat)
-                            shp_byte_array(shp_address_pointer) = led3
+                        For Each byte_value In System.BitConverter.GetBytes(main_data_lat)
+                            shp_byte_array(shp_address_pointer) = byte_value
                             shp_address_pointer = shp_address_pointer + 1
                         Next
                         row_record_count = row_record_count + 1
@@ -1526,45 +1526,45 @@ bye:
                 dbf_address_pointer = 4
                 ' The .dbf record count goes at bytes 4 to 7, little-endian. row_record_count
                 ' started at 1, hence the minus one.
-                For Each led3 In System.BitConverter.GetBytes(row_record_count - 1)
-                    dbf_byte_array(dbf_address_pointer) = led3
+                For Each byte_value In System.BitConverter.GetBytes(row_record_count - 1)
+                    dbf_byte_array(dbf_address_pointer) = byte_value
                     dbf_address_pointer = dbf_address_pointer + 1
                 Next
 
                 ' File length goes at byte 24, big-endian, in each file's own header, with each
                 ' file's own length.
                 shp_address_pointer = 24
-                For Each led3 In ReverseBytes(System.BitConverter.GetBytes(shp_length))
-                    shp_byte_array(shp_address_pointer) = led3
+                For Each byte_value In ReverseBytes(System.BitConverter.GetBytes(shp_length))
+                    shp_byte_array(shp_address_pointer) = byte_value
                     shp_address_pointer = shp_address_pointer + 1
                 Next
                 shp_address_pointer = 24
-                For Each led3 In ReverseBytes(System.BitConverter.GetBytes(shx_length))
-                    shx_byte_array(shp_address_pointer) = led3
+                For Each byte_value In ReverseBytes(System.BitConverter.GetBytes(shx_length))
+                    shx_byte_array(shp_address_pointer) = byte_value
                     shp_address_pointer = shp_address_pointer + 1
                 Next
 
                 ' The bounding box goes at byte 36 as Xmin, Ymin, Xmax, Ymax little-endian
                 ' doubles, the same in both files. It only covers points that were written.
                 shp_address_pointer = 36
-                For Each led3 In System.BitConverter.GetBytes(cur_long_min)
-                    shp_byte_array(shp_address_pointer) = led3
-                    shx_byte_array(shp_address_pointer) = led3
+                For Each byte_value In System.BitConverter.GetBytes(cur_long_min)
+                    shp_byte_array(shp_address_pointer) = byte_value
+                    shx_byte_array(shp_address_pointer) = byte_value
                     shp_address_pointer = shp_address_pointer + 1
                 Next
-                For Each led3 In System.BitConverter.GetBytes(cur_lat_min)
-                    shp_byte_array(shp_address_pointer) = led3
-                    shx_byte_array(shp_address_pointer) = led3
+                For Each byte_value In System.BitConverter.GetBytes(cur_lat_min)
+                    shp_byte_array(shp_address_pointer) = byte_value
+                    shx_byte_array(shp_address_pointer) = byte_value
                     shp_address_pointer = shp_address_pointer + 1
                 Next
-                For Each led3 In System.BitConverter.GetBytes(cur_long_max)
-                    shp_byte_array(shp_address_pointer) = led3
-                    shx_byte_array(shp_address_pointer) = led3
+                For Each byte_value In System.BitConverter.GetBytes(cur_long_max)
+                    shp_byte_array(shp_address_pointer) = byte_value
+                    shx_byte_array(shp_address_pointer) = byte_value
                     shp_address_pointer = shp_address_pointer + 1
                 Next
-                For Each led3 In System.BitConverter.GetBytes(cur_lat_max)
-                    shp_byte_array(shp_address_pointer) = led3
-                    shx_byte_array(shp_address_pointer) = led3
+                For Each byte_value In System.BitConverter.GetBytes(cur_lat_max)
+                    shp_byte_array(shp_address_pointer) = byte_value
+                    shx_byte_array(shp_address_pointer) = byte_value
                     shp_address_pointer = shp_address_pointer + 1
                 Next
 

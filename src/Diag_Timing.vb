@@ -151,7 +151,7 @@ Public Class Diag_Timing
         Try
             ' Sends "command value". Any reply line containing OK counts as success.
             _serialPort.WriteLine(DataGridView1.Rows.Item(rowselected).Cells(0).Value & " " & DataGridView1.Rows.Item(rowselected).Cells(2).Value)
-            readline = _serialPort.ReadLine.ToString
+            readline = _serialPort.ReadLine
             If readline.Contains("OK") Then
                 Label1.Text = DataGridView1.Rows.Item(rowselected).Cells(0).Value & " set to " & DataGridView1.Rows.Item(rowselected).Cells(2).Value
                 DataGridView1.Rows(rowselected).DefaultCellStyle.BackColor = passcolor
@@ -206,7 +206,7 @@ Public Class Diag_Timing
         Try
 
             _serialPort.WriteLine(DataGridView1.Rows.Item(rowselected).Cells(0).Value)
-            readline = _serialPort.ReadLine.ToString
+            readline = _serialPort.ReadLine
             answer = Split(readline, " ")
             ' The value is the second space-separated token. A reply without a space throws and is
             ' shown as No Response.
@@ -538,11 +538,11 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
         ' A period of 0 only stamps the clock, so the first warmup flash goes out without a wait.
         wait_period(0)
         Dim max_signal_index As Integer
-        Dim gotnum As Integer
+        Dim flash As Integer
         SetUIText(Label10, "Warming Up Flash Tube")
         ' Warmup flashes are fired and their replies discarded. Each reply is still read so the
         ' next ReadLine gets its own command's answer.
-        For gotnum = 0 To CInt(TextBox9.Text) - 1
+        For flash = 0 To CInt(TextBox9.Text) - 1
 
             If BackgroundWorker1.CancellationPending Then
                 e.Cancel = True
@@ -551,7 +551,7 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
                 Return
             End If
             _serialPort.WriteLine("DFIR")
-            readline = _serialPort.ReadLine.ToString
+            readline = _serialPort.ReadLine
             If wait_period(count_delay) = -1 Then
                 Return
             End If
@@ -570,7 +570,7 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
         For tx_counter = start_tx To stop_tx Step iter_tx
 
             _serialPort.WriteLine("MSTD " & tx_counter.ToString)
-            readline = _serialPort.ReadLine.ToString
+            readline = _serialPort.ReadLine
 
             If readline.Contains("OK") Then
                 SetUIText(Label10, "Tx Delay = " & tx_counter.ToString)
@@ -594,7 +594,7 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
 
             For rx_counter = start_rx To stop_rx Step iter_rx
                 _serialPort.WriteLine("MSRD " & rx_counter.ToString)
-                readline = _serialPort.ReadLine.ToString
+                readline = _serialPort.ReadLine
 
                 If readline.Contains("OK") Then
                     SetUIText(Label10, "Rx Delay = " & rx_counter.ToString)
@@ -611,7 +611,7 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
 
                 End If
 
-                For gotnum = 0 To CInt(TextBox8.Text) - 1
+                For flash = 0 To CInt(TextBox8.Text) - 1
                     ' Cancel is only seen between flashes, so a stop waits for the current reply
                     ' and period.
                     If BackgroundWorker1.CancellationPending Then
@@ -620,13 +620,13 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
                         Return
                     End If
                     _serialPort.WriteLine("DFIR")
-                    readline = _serialPort.ReadLine.ToString
-                    SetUIText(Label10, gotnum + 1 & ":" & readline)
-                    Dim regresults() As String = Split(readline, ",")
+                    readline = _serialPort.ReadLine
+                    SetUIText(Label10, flash + 1 & ":" & readline)
+                    Dim reply_fields() As String = Split(readline, ",")
                     Dim i As Integer = 0
-                    For Each item In regresults
+                    For Each item In reply_fields
                         Try
-                            all_results(i, gotnum) = Double.Parse(item, Globalization.CultureInfo.InvariantCulture)
+                            all_results(i, flash) = Double.Parse(item, Globalization.CultureInfo.InvariantCulture)
                         Catch ex As Exception
                             MsgBox(ex.Message)
                             e.Cancel = True
@@ -714,7 +714,7 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
         ' The sweep leaves the last pair programmed. The best row's pair is written back here.
         tx_counter = DataGridView2.Rows(max_signal_index).Cells(1).Value
         _serialPort.WriteLine("MSTD " & tx_counter.ToString)
-        readline = _serialPort.ReadLine.ToString
+        readline = _serialPort.ReadLine
 
         ' The Tx part is kept here: Label10 itself may not show it yet when Rx is added below.
         Dim tx_text As String = "Error Setting Transmit Delay"
@@ -725,7 +725,7 @@ ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
 
         rx_counter = DataGridView2.Rows(max_signal_index).Cells(2).Value
         _serialPort.WriteLine("MSRD " & rx_counter.ToString)
-        readline = _serialPort.ReadLine.ToString
+        readline = _serialPort.ReadLine
         If readline.Contains("OK") Then
             SetUIText(Label10, tx_text & ", Rx Delay = " & rx_counter.ToString & " have been programmed.")
         Else

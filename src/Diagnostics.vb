@@ -243,7 +243,7 @@ Public Class Diagnostics
 
             ' ReadLine blocks until a full line arrives or ReadTimeout passes. A timeout throws
             ' and is reported as No Response.
-            readline = _serialPort.ReadLine().ToString()
+            readline = _serialPort.ReadLine()
             If readline.Contains("OK") Then
                 Label1.Text = DataGridView1.Rows(rowselected).Cells(0).Value & " set to " & DataGridView1.Rows(rowselected).Cells(2).Value
 
@@ -302,7 +302,7 @@ Public Class Diagnostics
 
     ''' <summary>
     ''' Sends the bare command. The reply is split on spaces and the second piece is shown, e.g.
-    ''' "SERN 123456" gives "123456". A reply with no space throws on EvalChr(1) and is reported as
+    ''' "SERN 123456" gives "123456". A reply with no space throws on answer(1) and is reported as
     ''' No Response.
     ''' </summary>
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
@@ -314,10 +314,10 @@ Public Class Diagnostics
         DataGridView1.Rows(rowselected).Cells(2).Style.BackColor = basecolor
         Try
             _serialPort.WriteLine(DataGridView1.Rows(rowselected).Cells(0).Value)
-            readline = _serialPort.ReadLine().ToString()
-            Dim EvalChr() As String
-            EvalChr = Split(readline, " ")
-            DataGridView1.Rows(rowselected).Cells(2).Value = EvalChr(1)
+            readline = _serialPort.ReadLine()
+            Dim answer() As String
+            answer = Split(readline, " ")
+            DataGridView1.Rows(rowselected).Cells(2).Value = answer(1)
             _serialPort.DiscardInBuffer()
             Label1.Text = DataGridView1.Rows(rowselected).Cells(0).Value & " read as " & readline
         Catch ex As Exception
@@ -361,7 +361,7 @@ Public Class Diagnostics
                 Label1.Update()
                 _serialPort.ReadTimeout = long_timeout
                 _serialPort.WriteLine("FCLR")
-                readline = _serialPort.ReadLine().ToString
+                readline = _serialPort.ReadLine()
                 If readline.Contains("OK") Then
                     Label1.Text = "Memory All Cleared"
                 Else
@@ -410,25 +410,25 @@ Public Class Diagnostics
 
         OpenFileDialog1.Filter = "Text File (*.txt)|*.txt"
         OpenFileDialog1.FileName = ""
-        Dim allchars As String
+        Dim folder As String
         If OpenFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            allchars = OpenFileDialog1.FileName
-            chroffset = allchars.Length - 1
+            folder = OpenFileDialog1.FileName
+            chroffset = folder.Length - 1
             For i = chroffset To 1 Step -1
-                If allchars(i) = "\" Or allchars(i) = "/" Then
+                If folder(i) = "\" Or folder(i) = "/" Then
                     Exit For
                 End If
             Next
-            allchars = allchars.Substring(0, i)
+            folder = folder.Substring(0, i)
 
             If My.Computer.FileSystem.DirectoryExists(app_data_files_location) = False Then
                 My.Computer.FileSystem.CreateDirectory(app_data_files_location)
             End If
-            My.Computer.FileSystem.WriteAllText(app_data_files_location & "\diagnostic_files_location.txt", allchars, False)
+            My.Computer.FileSystem.WriteAllText(app_data_files_location & "\diagnostic_files_location.txt", folder, False)
 
         End If
 
-        Dim allcriteria() As String
+        Dim fields() As String
         ' After Cancel, FileName is still the empty string set above, so nothing is loaded.
         If My.Computer.FileSystem.FileExists(OpenFileDialog1.FileName) Then
             Try
@@ -443,17 +443,17 @@ Public Class Diagnostics
                         While Not .EndOfData
                             Try
                                 ' Process row
-                                allcriteria = Split(.ReadLine, "|")
-                                If allcriteria(0).Length > 0 Then
+                                fields = Split(.ReadLine, "|")
+                                If fields(0).Length > 0 Then
 
                                     For i = 0 To diagnostics_commands.Length - 1
                                         ' Matching uses Contains, so any first field that includes
                                         ' a command's text fills that command's row, command cell
                                         ' included.
-                                        If allcriteria(0).Contains(diagnostics_commands(i).command) Then
-                                            DataGridView1.Rows(i).Cells(0).Value = allcriteria(0)
-                                            DataGridView1.Rows(i).Cells(1).Value = allcriteria(1)
-                                            DataGridView1.Rows(i).Cells(2).Value = allcriteria(2)
+                                        If fields(0).Contains(diagnostics_commands(i).command) Then
+                                            DataGridView1.Rows(i).Cells(0).Value = fields(0)
+                                            DataGridView1.Rows(i).Cells(1).Value = fields(1)
+                                            DataGridView1.Rows(i).Cells(2).Value = fields(2)
                                         End If
                                     Next
 
@@ -461,8 +461,8 @@ Public Class Diagnostics
                                     ' leaves the grid filled from this line.
                                     For i = 0 To all_textboxes.Length - 1
 
-                                        If allcriteria(0) = all_textboxes(i).Name Then
-                                            all_textboxes(i).Text = allcriteria(1)
+                                        If fields(0) = all_textboxes(i).Name Then
+                                            all_textboxes(i).Text = fields(1)
 
                                         End If
                                     Next
@@ -499,21 +499,21 @@ Public Class Diagnostics
 
         SaveFileDialog1.Filter = "Text File (*.txt)|*.txt"
         SaveFileDialog1.RestoreDirectory = False
-        Dim allchars As String
+        Dim folder As String
         If SaveFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
             If My.Computer.FileSystem.DirectoryExists(app_data_files_location) = False Then
                 My.Computer.FileSystem.CreateDirectory(app_data_files_location)
             End If
-            allchars = SaveFileDialog1.FileName
-            chroffset = allchars.Length - 1
+            folder = SaveFileDialog1.FileName
+            chroffset = folder.Length - 1
             For i = chroffset To 1 Step -1
-                If allchars(i) = "\" Or allchars(i) = "/" Then
+                If folder(i) = "\" Or folder(i) = "/" Then
                     Exit For
                 End If
             Next
             ' Same folder extraction as in Button7.
-            allchars = allchars.Substring(0, i)
-            My.Computer.FileSystem.WriteAllText(app_data_files_location & "\diagnostic_files_location.txt", allchars, False)
+            folder = folder.Substring(0, i)
+            My.Computer.FileSystem.WriteAllText(app_data_files_location & "\diagnostic_files_location.txt", folder, False)
 
             Try
                 writer = New System.IO.StreamWriter(SaveFileDialog1.FileName, False)
@@ -546,7 +546,7 @@ Public Class Diagnostics
             Case ControlChars.Back
 
             Case Else
-                e.KeyChar = ChrW(0)
+                e.KeyChar = ControlChars.NullChar
         End Select
 
     End Sub
@@ -557,7 +557,7 @@ Public Class Diagnostics
             Case ControlChars.Back
 
             Case Else
-                e.KeyChar = ChrW(0)
+                e.KeyChar = ControlChars.NullChar
         End Select
 
     End Sub
@@ -568,7 +568,7 @@ Public Class Diagnostics
             Case ControlChars.Back
 
             Case Else
-                e.KeyChar = ChrW(0)
+                e.KeyChar = ControlChars.NullChar
         End Select
 
     End Sub
@@ -579,7 +579,7 @@ Public Class Diagnostics
             Case ControlChars.Back
 
             Case Else
-                e.KeyChar = ChrW(0)
+                e.KeyChar = ControlChars.NullChar
         End Select
 
     End Sub
@@ -590,7 +590,7 @@ Public Class Diagnostics
             Case ControlChars.Back
 
             Case Else
-                e.KeyChar = ChrW(0)
+                e.KeyChar = ControlChars.NullChar
         End Select
 
     End Sub
@@ -601,7 +601,7 @@ Public Class Diagnostics
             Case ControlChars.Back
 
             Case Else
-                e.KeyChar = ChrW(0)
+                e.KeyChar = ControlChars.NullChar
         End Select
 
     End Sub
@@ -612,7 +612,7 @@ Public Class Diagnostics
             Case ControlChars.Back
 
             Case Else
-                e.KeyChar = ChrW(0)
+                e.KeyChar = ControlChars.NullChar
         End Select
 
     End Sub

@@ -83,8 +83,8 @@ Public Class Firmware_Update
     ''' Keeps bits 16-24, the range selector used in ImportP24HEXFile.
     ''' </summary>
     Public Const UPPER_BYTE_MASK2 As Integer = &H1FF0000
-    Public s1 As String
-    Public s2 As String
+    Public firmware_folder As String
+    Public zip_filename As String
 
     Private Declare Function GetPrivateProfileString Lib "kernel32" _
                       Alias "GetPrivateProfileStringA" (ByVal lpApplicationName _
@@ -513,7 +513,6 @@ en:
     ''' </summary>
     Public Function ReadVersion() As String
         Dim myBootOut(10) As Byte
-        Dim codeVersion As String
         Dim retCode As Integer
 
         myBootOut(0) = 0  ' 00 02
@@ -524,8 +523,7 @@ en:
             ReadVersion = 0
             GoTo en
         End If
-        codeVersion = "v" & myBootOut(3) & "." & myBootOut(2)
-        ReadVersion = codeVersion
+        ReadVersion = "v" & myBootOut(3) & "." & myBootOut(2)
 en:
     End Function
 
@@ -605,14 +603,14 @@ en:
         Dim datLen1 As Byte
         Dim row As Integer
         Dim Line As String
-        Dim Line1 As String
-        Dim rowfull As Boolean
+        Dim hexByte As String
+        Dim rowblank As Boolean
         Dim EEFile As StreamWriter
         Dim MEMFile As StreamWriter
         Dim ConfigFile As StreamWriter
         Dim FilesBuf As String
         Dim AllLines() As String
-        Dim datLenCrypt As Byte
+        Dim datLenCarry As Byte
 
         ' verify HEX file format
         validHex = ValidateHEXFile(InHEXFile)
@@ -698,9 +696,9 @@ endhex:
             ' DeviceWrtBlock - 1, so the two agree when writeblock in the INI is 256; outDat also
             ' caps a row at 512 bytes.
             StartAddr = mcuHEX(0).address And ROW_START_MASK
-            ' rowfull stays True while every byte placed in the row, other than each fourth, is
+            ' rowblank stays True while every byte placed in the row, other than each fourth, is
             ' FF; such rows are left out of the row file.
-            rowfull = True  'sets the first row to write
+            rowblank = True
 
             Do While loopIdx < UBound(mcuHEX) + 1  ' go thru each line
 
@@ -722,7 +720,7 @@ endhex:
 
                             ' Only rows holding data are written, each as DeviceWrtBlock / 16
                             ' lines.
-                            If rowfull = False Then
+                            If rowblank = False Then
 
                                 Do While datLen < PicBootS.DeviceWrtBlock
 
@@ -739,7 +737,7 @@ endhex:
                                         MEMFile.WriteLine(Line)
                                     End If
                                 Loop
-                                rowfull = True
+                                rowblank = True
 
                             End If
 
@@ -760,15 +758,15 @@ endhex:
                             ' set up data as long as it is less than wpr if not partial data then start to truncate data and put on next
                             ' line. 
 
-                            For datLen = 0 To datLenCrypt - 1
+                            For datLen = 0 To datLenCarry - 1
                                 outDat(datLen) = datLine(datLen)
 
                                 If ((datLen + 1) Mod 4 <> 0) And (datLine(datLen) <> 255) Then
-                                    rowfull = False
+                                    rowblank = False
                                 End If
 
                             Next
-                            datLenCrypt = 0
+                            datLenCarry = 0
                         End If
 
                         ' if the line address + number of bytes > wpr then only put wpr max amount of data into the array so
@@ -776,11 +774,11 @@ endhex:
 
                         If (mcuHEX(loopIdx).address + mcuHEX(loopIdx).datLen - StartAddr) > (PicBootS.DeviceWrtBlock - 1) Then
                             'if data will span 2 rows then need to save the extra data until it is time write next row
-                            datLenCrypt = ((PicBootS.DeviceWrtBlock - 1) And mcuHEX(loopIdx).address) + mcuHEX(loopIdx).datLen - PicBootS.DeviceWrtBlock
+                            datLenCarry = ((PicBootS.DeviceWrtBlock - 1) And mcuHEX(loopIdx).address) + mcuHEX(loopIdx).datLen - PicBootS.DeviceWrtBlock
 
-                            mcuHEX(loopIdx).datLen = mcuHEX(loopIdx).datLen - datLenCrypt
+                            mcuHEX(loopIdx).datLen = mcuHEX(loopIdx).datLen - datLenCarry
 
-                            For datLen = 0 To datLenCrypt - 1
+                            For datLen = 0 To datLenCarry - 1
                                 datLine(datLen) = Val("&H" & Mid(mcuHEX(loopIdx).data, datLen * 2 + 1 + mcuHEX(loopIdx).datLen * 2, 2))
                             Next
                         End If
@@ -794,7 +792,7 @@ endhex:
                             dataPtr = dataPtr + 1
 
                             If ((datLen + 1) Mod 4 <> 0) And (Val("&H" & Mid(mcuHEX(loopIdx).data, datLen * 2 + 1, 2)) <> 255) Then
-                                rowfull = False
+                                rowblank = False
                             End If
                         Next
 
@@ -807,10 +805,10 @@ endhex:
                         ' EE and config records are copied as they are, one record per line,
                         ' without row padding.
                         datLen = 1
-                        Line1 = Mid(mcuHEX(loopIdx).data, datLen, 2)
-                        Do While Line1 <> ""
-                            Line = Line & Line1 & " "
-                            Line1 = Mid(mcuHEX(loopIdx).data, datLen * 2 + 1, 2)
+                        hexByte = Mid(mcuHEX(loopIdx).data, datLen, 2)
+                        Do While hexByte <> ""
+                            Line = Line & hexByte & " "
+                            hexByte = Mid(mcuHEX(loopIdx).data, datLen * 2 + 1, 2)
                             datLen = datLen + 1
 
 
@@ -824,10 +822,10 @@ endhex:
                         Line = Dec2Hex(mcuHEX(loopIdx).address, 7) & " "
 
                         datLen = 1
-                        Line1 = Mid(mcuHEX(loopIdx).data, datLen, 2)
-                        Do While Line1 <> ""
-                            Line = Line & Line1 & " "
-                            Line1 = Mid(mcuHEX(loopIdx).data, datLen * 2 + 1, 2)
+                        hexByte = Mid(mcuHEX(loopIdx).data, datLen, 2)
+                        Do While hexByte <> ""
+                            Line = Line & hexByte & " "
+                            hexByte = Mid(mcuHEX(loopIdx).data, datLen * 2 + 1, 2)
                             datLen = datLen + 1
                         Loop
 
@@ -845,7 +843,7 @@ endhex:
             datLen = 0
             Line = " "
 
-            If rowfull = False Then
+            If rowblank = False Then
 
                 Do While datLen < PicBootS.DeviceWrtBlock
 
@@ -997,13 +995,13 @@ dierr:
         Dim retCode As Short
         Dim outData(512) As Byte
         Dim rdOK As Boolean
-        Dim LoopFlag As Boolean
+        Dim verifyOK As Boolean
         Dim maxWriteCount As Short
         Dim byteIndx As Short
         Dim myStr As String
         Dim StoredResult As Short
 
-        LoopFlag = True
+        verifyOK = True
         rdOK = True
         index = 0
         maxWriteCount = BlockSize / 16
@@ -1135,7 +1133,7 @@ dierr:
                             ' A mismatch is logged and the run goes on; other negative codes stop
                             ' it.
                             StoredResult = -101  'fail verify - but keep going and set result to -101)
-                            LoopFlag = False
+                            verifyOK = False
                         Else
                             WriteRangeDevMem = retCode
                             GoTo endex
@@ -1151,7 +1149,7 @@ dierr:
             End If
         Loop
 
-        If LoopFlag = False Then
+        If verifyOK = False Then
             WriteRangeDevMem = -101
         Else
             WriteRangeDevMem = retCode
@@ -1171,7 +1169,7 @@ endex:
         Dim inIdx As Integer
         Dim outDataV(512) As Byte
         Dim retCode As Short
-        Dim LoopFlag As Boolean
+        Dim verifyOK As Boolean
 
         ' Opened with append True, so the log keeps the mismatches of every block since
         ' WriteRangeDevMem emptied it.
@@ -1193,7 +1191,7 @@ endex:
             VerifyWrite = retCode
             GoTo erout
         Else
-            LoopFlag = True
+            verifyOK = True
             Do While inIdx < retCode
                 If picV.BootCmd = 1 Then
                     ' Program memory is compared four bytes per device address step of 2.
@@ -1217,7 +1215,7 @@ endex:
                                                     VerError.WriteLine("Verify Error at 0x" & Hex(readIdx) & " should be: 0x" & _
                                                     Hex(outArray(inIdx + 3) * &H1000000L + outArray(inIdx + 2) * &H10000 + outArray(inIdx + 1) * &H100 + outArray(inIdx)) & " but read: 0x" & _
                                                     Hex(outDataV(inIdx + 3) * &H1000000L + outDataV(inIdx + 2) * &H10000 + outDataV(inIdx + 1) * &H100 + outDataV(inIdx)))
-                                                    LoopFlag = False
+                                                    verifyOK = False
                                                 End If
 
                                         End Select
@@ -1239,7 +1237,7 @@ endex:
 
                                                 VerError.WriteLine("Verify Error at 0x" & Hex(readIdx) & " should be: 0x" & Hex(outArray(inIdx + 3) * &H1000000L + outArray(inIdx + 2) * &H10000 + outArray(inIdx + 1) * &H100 + outArray(inIdx)) & " but read: 0x" & _
                                                 Hex(outDataV(inIdx + 3) * &H1000000L + outDataV(inIdx + 2) * &H10000 + outDataV(inIdx + 1) * &H100 + outDataV(inIdx)))
-                                                LoopFlag = False
+                                                verifyOK = False
                                         End Select
                                 End Select
 
@@ -1251,7 +1249,7 @@ endex:
                         If (outDataV(inIdx) <> outArray(inIdx)) Or (outDataV(inIdx + 1) <> outArray(inIdx + 1)) Or (outDataV(inIdx + 2) <> outArray(inIdx + 2)) Or (outDataV(inIdx + 3) <> outArray(inIdx + 3)) Then
                             VerError.WriteLine("Verify Error at 0x" & Hex(readIdx) & " should be: 0x" & Hex(outArray(inIdx + 3) * &H1000000L + outArray(inIdx + 2) * &H10000 + outArray(inIdx + 1) * &H100 + outArray(inIdx)) & " but read: 0x" & _
                                Hex(outDataV(inIdx + 3) * &H1000000L + outDataV(inIdx + 2) * &H10000 + outDataV(inIdx + 1) * &H100 + outDataV(inIdx)))
-                            LoopFlag = False
+                            verifyOK = False
                         End If
 
                         inIdx = inIdx + 4
@@ -1259,7 +1257,7 @@ endex:
                         If (outDataV(inIdx) <> outArray(inIdx)) Or (outDataV(inIdx + 1) <> outArray(inIdx + 1)) Then
                             VerError.WriteLine("Verify Error at 0x" & Hex(readIdx) & " should be: 0x" & Hex(outArray(inIdx + 1) * &H100 + outArray(inIdx)) & " but read: 0x" & _
                                Hex(outDataV(inIdx + 1) * &H100 + outDataV(inIdx)))
-                            LoopFlag = False
+                            verifyOK = False
                         End If
                         inIdx = inIdx + 2
 
@@ -1274,7 +1272,7 @@ endex:
 
             Loop
 
-            If LoopFlag = False Then
+            If verifyOK = False Then
                 VerifyWrite = -12
             Else
                 VerifyWrite = retCode
@@ -1364,15 +1362,15 @@ erout:
                 Exit For
             End If
         Next
-        s1 = filename.Substring(0, i)
-        s2 = filename.Substring(i + 1, filename.Length - i - 1)
-        pdb_filename = Replace(s2, ".zip", ".pdb")
-        hex_filename = Replace(s2, ".zip", ".hex")
+        firmware_folder = filename.Substring(0, i)
+        zip_filename = filename.Substring(i + 1, filename.Length - i - 1)
+        pdb_filename = Replace(zip_filename, ".zip", ".pdb")
+        hex_filename = Replace(zip_filename, ".zip", ".hex")
         If Not My.Computer.FileSystem.DirectoryExists(app_data_files_location) Then
             My.Computer.FileSystem.CreateDirectory(app_data_files_location)
         End If
         ' Button3 reads this file to open the dialog in the same folder next time.
-        My.Computer.FileSystem.WriteAllText(app_data_files_location + "\firmware_files_location.txt", s1, False)
+        My.Computer.FileSystem.WriteAllText(app_data_files_location + "\firmware_files_location.txt", firmware_folder, False)
 
         ' Wait is False, so Shell returns while unzip is still running. The .pdb is first read
         ' only after the serial exchange and several seconds of sleeps, the .hex later still. -o
@@ -1528,14 +1526,14 @@ erout:
             Dim dataOut(128) As Byte
             Dim dataOut1(133) As Byte
             dataOut1(0) = &H1
-            Dim l, NumBlocks As Integer
+            Dim nakCount, NumBlocks As Integer
             Dim byteRx As Byte
             Dim k As Integer
-            Dim tmpdata(1) As Byte
+            Dim blockNumberBytes(1) As Byte
             Dim rtn As Integer
-            Dim rtnB(1) As Byte
+            Dim crcBytes(1) As Byte
             Dim lastblock As Byte
-            l = 0
+            nakCount = 0
 
             ' Drops bytes still buffered from the polling above so the next read sees fresh
             ' replies.
@@ -1558,12 +1556,12 @@ erout:
                 ' bytes of FF padding. A zero-length file sends no blocks, only the end-of-file
                 ' mark.
                 NumBlocks = Math.Ceiling(fileByteLen(i) / 128)
-                l = 0
+                nakCount = 0
                 For j As Integer = 0 To NumBlocks - 1
                     ' Block numbers start at 1 for each file and keep only the low byte, so block
                     ' 256 goes out as 00. Header for block 1: 01 01 FE.
-                    tmpdata = BitConverter.GetBytes(j + 1)
-                    dataOut1(1) = tmpdata(0)
+                    blockNumberBytes = BitConverter.GetBytes(j + 1)
+                    dataOut1(1) = blockNumberBytes(0)
                     dataOut1(2) = 255 - dataOut1(1)
 
                     ' create data packet for this block
@@ -1578,11 +1576,11 @@ erout:
 
                     Next
 
-                    ' GetBytes gives the Integer little-endian, so rtnB(1) is the CRC high byte;
+                    ' GetBytes gives the Integer little-endian, so crcBytes(1) is the CRC high byte;
                     ' it goes out first at offset 131, the low byte at 132.
-                    rtnB = BitConverter.GetBytes(calcrc(dataOut, 128))
-                    dataOut1(131) = rtnB(1)
-                    dataOut1(132) = rtnB(0)
+                    crcBytes = BitConverter.GetBytes(calcrc(dataOut, 128))
+                    dataOut1(131) = crcBytes(1)
+                    dataOut1(132) = crcBytes(0)
 
                     _serialPort.Write(dataOut1, 0, 133)
                     RichTextBox1.Text = RichTextBox1.Text & "."
@@ -1591,13 +1589,13 @@ erout:
                     If byteRx = &H15 Then
                         ' After 0x15 one more reply byte is read and dropped before the resend.
                         byteRx = _serialPort.ReadByte()
-                        l = l + 1
-                        If l = 10 Then
+                        nakCount = nakCount + 1
+                        If nakCount = 10 Then
                             Exit For
                         End If
-                        ' Decrementing the For variable makes Next resend the same block. l counts
-                        ' NAK replies for the whole file, not per block; on the tenth the block
-                        ' loop is left and the end-of-file mark is sent anyway.
+                        ' Decrementing the For variable makes Next resend the same block. nakCount
+                        ' counts NAK replies for the whole file, not per block; on the tenth the
+                        ' block loop is left and the end-of-file mark is sent anyway.
                         j = j - 1  ' re-send same block if error response
                     End If
 
@@ -1610,7 +1608,7 @@ erout:
                 lastblock = _serialPort.ReadByte()
                 If lastblock = &H15 Then
                     ' A 0x15 after the end-of-file mark makes the outer Next repeat this file from
-                    ' block 1, with l reset to 0.
+                    ' block 1, with nakCount reset to 0.
                     i = i - 1
                 End If
 

@@ -1524,8 +1524,8 @@ erout:
             ' Packet layout, 133 bytes sent: 01, block number, 255 minus block number, 128 data
             ' bytes, CRC high, CRC low. dataOut holds just the 128 bytes the CRC covers.
             Dim dataOut(128) As Byte
-            Dim dataOut1(133) As Byte
-            dataOut1(0) = &H1
+            Dim packet(133) As Byte
+            packet(0) = &H1
             Dim nakCount, NumBlocks As Integer
             Dim byteRx As Byte
             Dim k As Integer
@@ -1561,28 +1561,27 @@ erout:
                     ' Block numbers start at 1 for each file and keep only the low byte, so block
                     ' 256 goes out as 00. Header for block 1: 01 01 FE.
                     blockNumberBytes = BitConverter.GetBytes(j + 1)
-                    dataOut1(1) = blockNumberBytes(0)
-                    dataOut1(2) = 255 - dataOut1(1)
+                    packet(1) = blockNumberBytes(0)
+                    packet(2) = 255 - packet(1)
 
                     ' create data packet for this block
                     For k = 0 To 127
                         If (j * 128 + k >= fileByteLen(i)) Then
                             dataOut(k) = &HFF
-                            dataOut1(k + 3) = dataOut(k)  ' not sure about this.  this line may not matter.
                         Else
                             dataOut(k) = AllData(fileBaseAddress(i) + j * 128 + k)
                         End If
-                        dataOut1(k + 3) = dataOut(k)  ' not sure about this.  this line may not matter.
+                        packet(k + 3) = dataOut(k)
 
                     Next
 
                     ' GetBytes gives the Integer little-endian, so crcBytes(1) is the CRC high byte;
                     ' it goes out first at offset 131, the low byte at 132.
                     crcBytes = BitConverter.GetBytes(calcrc(dataOut, 128))
-                    dataOut1(131) = crcBytes(1)
-                    dataOut1(132) = crcBytes(0)
+                    packet(131) = crcBytes(1)
+                    packet(132) = crcBytes(0)
 
-                    _serialPort.Write(dataOut1, 0, 133)
+                    _serialPort.Write(packet, 0, 133)
                     RichTextBox1.Text = RichTextBox1.Text & "."
                     RichTextBox1.Update()
                     byteRx = _serialPort.ReadByte()
@@ -1601,10 +1600,10 @@ erout:
 
                 Next
 
-                Dim dataOut2(1) As Byte
+                Dim endOfFileMark(1) As Byte
                 ' 0x16 closes one file; 0x17 below closes the whole transfer.
-                dataOut2(0) = &H16  ' end of file mark
-                _serialPort.Write(dataOut2, 0, 1)
+                endOfFileMark(0) = &H16  ' end of file mark
+                _serialPort.Write(endOfFileMark, 0, 1)
                 lastblock = _serialPort.ReadByte()
                 If lastblock = &H15 Then
                     ' A 0x15 after the end-of-file mark makes the outer Next repeat this file from
@@ -1618,9 +1617,9 @@ erout:
                 RichTextBox1.Text = RichTextBox1.Text & vbLf
             Next
 
-            Dim dataOut3(1) As Byte
-            dataOut3(0) = &H17  ' end of file transfer
-            _serialPort.Write(dataOut3, 0, 1)
+            Dim endOfTransferMark(1) As Byte
+            endOfTransferMark(0) = &H17  ' end of file transfer
+            _serialPort.Write(endOfTransferMark, 0, 1)
             System.Threading.Thread.Sleep(2000)
 
             RichTextBox1.Text = RichTextBox1.Text & vbLf

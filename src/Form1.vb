@@ -72,10 +72,10 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' When l_SM2Cdetected is True the four extra columns are added. Columns run from 0 to l_numc
+    ''' When l_extended_model is True the four extra columns are added. Columns run from 0 to l_numc
     ''' inclusive.
     ''' </summary>
-    Private Sub Create_New_Tab(Optional ByVal l_SM2Cdetected As Boolean = False)
+    Private Sub Create_New_Tab(Optional ByVal l_extended_model As Boolean = False)
 
         Dim l_numc As Integer
         Dim close_button As Button
@@ -83,7 +83,7 @@ Public Class Form1
         Dim datagridobject As DataGridView
 
         l_numc = numberofdatacolumns
-        If l_SM2Cdetected = False Then
+        If l_extended_model = False Then
             l_numc = numberofdatacolumns - 4
         End If
 
@@ -1218,7 +1218,6 @@ Public Class Form1
 
                                     End If
                                 End If
-bye:
                                 ' The description is closed and the geometry written only after
                                 ' the last column, so every column's lines land inside the
                                 ' description first.

@@ -624,16 +624,15 @@ Public Class Form1
                 Else
                     SM2Qddetected = False
                 End If
-                l_numc = numberofdatacolumns
-                If SM2Cdetected = False And SM2Qddetected = False Then
-                    l_numc = numberofdatacolumns - 4
-                End If
             Catch ex As Exception
                 ' No model reply: the layout without the four extra columns.
                 SM2Cdetected = False
                 SM2Qddetected = False
-                l_numc = numberofdatacolumns - 4
             End Try
+            l_numc = numberofdatacolumns
+            If SM2Cdetected = False And SM2Qddetected = False Then
+                l_numc = numberofdatacolumns - 4
+            End If
 
             extended_model = SM2Cdetected Or SM2Qddetected
 
